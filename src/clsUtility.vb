@@ -4,7 +4,6 @@ Imports System.Data
 Imports System.DateTime
 Imports System.Xml.XPath
 Imports System.Reflection.Assembly
-Imports System.String
 Imports System.Configuration
 Imports System.io
 
@@ -165,7 +164,7 @@ Public Class clsUtility
         Return ds
     End Function
 
-    Public Shared Sub WriteToLogFile(ByVal location As String, ByVal err As String)
+    Public Shared Sub WriteToLogFile(ByVal location As String, Optional ByVal err As String = "")
 
         Dim log1 As FileStream = Nothing
         Dim logwrite1 As FileStream = Nothing

@@ -1,0 +1,86 @@
+Imports OrderPickingManager
+
+Public Class QuickBooksTests
+
+    Private Function OrderNumbers(ByVal grid As Infragistics.Win.UltraWinGrid.UltraGrid) As String()
+        Return Enumerable.Range(0, grid.Rows.Count).Select(Function(i) grid.Rows(i).Cells("SalesOrderNo").Value.ToString).ToArray
+    End Function
+
+    Private Function Invoiced(ByVal lineID As String) As String
+        Return TestSupport.CompanyFile.SelectSingleNode("//SalesOrderLineRet[TxnLineID='" & lineID & "']/Invoiced").InnerText
+    End Function
+
+    <Fact>
+    Public Sub GetSalesOrdersListsTheOpenOrdersAndSavesThem()
+        TestSupport.ResetAll()
+
+        Using form As New frmSendSO
+            Assert.True(form.GetSOFromQuickBook())
+            ' 1000 is fully invoiced and is left out.
+            Assert.Equal({"1001", "1002", "1003", "1004"}, OrderNumbers(form.dgQuickBookSO))
+        End Using
+
+        Assert.Equal(4, TestSupport.ServerTable("SELECT * FROM SalesOrder").Rows.Count)
+        Dim lines As DataTable = TestSupport.ServerTable("SELECT ItemNo, ItemCode, ItemQty, ItemTxnID FROM SalesOrderDetail WHERE SalesOrderNo = '1001' ORDER BY ItemCode")
+        Assert.Equal({"Bolt", "Bolt Large", "Washer"}, lines.Rows.Cast(Of DataRow).Select(Function(r) r("ItemCode").ToString))
+        ' The barcode is the exact item's, not that of an item whose name contains it.
+        Assert.Equal("9312345000019", lines.Rows(0)("ItemNo"))
+        Assert.Equal("9312345000026", lines.Rows(1)("ItemNo"))
+        Assert.Equal("4-1796119200", lines.Rows(0)("ItemTxnID"))
+    End Sub
+
+    <Fact>
+    Public Sub DateFilterKeepsTheOrdersModifiedInTheRange()
+        TestSupport.ResetAll()
+
+        Using form As New frmSendSO
+            form.chkEnableFilter.Checked = True
+            form.dtpkStartDate.Value = New Date(2026, 12, 8)
+            form.dtpkEndDate.Value = New Date(2026, 12, 12)
+            Assert.True(form.GetSOFromQuickBook())
+            Assert.Equal({"1002", "1003"}, OrderNumbers(form.dgQuickBookSO))
+        End Using
+
+        Assert.Equal(5, TestSupport.ServerTable("SELECT * FROM SalesOrderDetail").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CreateInvoiceInvoicesOnlyThePickedLines()
+        TestSupport.ResetAll()
+        Using form As New frmSendSO
+            Assert.True(form.GetSOFromQuickBook())
+        End Using
+        Assert.True(clsDatabaseFunctions.UpdatedSalesOrderDetail("1002", "Hinge", "6"))
+        Assert.True(clsDatabaseFunctions.UpdatedSalesOrderDetail("1002", "Bolt", "5"))
+
+        Assert.True(New clsQuicken().CreateInvoice())
+
+        Assert.Equal("6", Invoiced("8-1796378400"))
+        Assert.Equal("5", Invoiced("9-1796378400"))
+        Assert.Equal("0", Invoiced("A-1796378400"))
+        ' The orders with nothing picked get no invoice.
+        Assert.Equal("0", Invoiced("4-1796119200"))
+        Dim invoices As Xml.XmlNodeList = TestSupport.CompanyFile.SelectNodes("//InvoiceRet")
+        Assert.Equal(2, invoices.Count)
+        Assert.Equal("Bayside Builders", invoices(1).SelectSingleNode("CustomerRef/FullName").InnerText)
+        Assert.Equal(0, TestSupport.ServerTable("SELECT * FROM SalesOrder").Rows.Count)
+        Assert.Equal(0, TestSupport.ServerTable("SELECT * FROM SalesOrderDetail").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseOrderAndInvoiceDeletionChangeTheCompanyFile()
+        TestSupport.ResetAll()
+        Dim quicken As New clsQuicken
+
+        quicken.TestPOWorks()
+        Dim order As Xml.XmlNode = TestSupport.CompanyFile.SelectSingleNode("//PurchaseOrderRet")
+        Assert.Equal("Supplier Example", order.SelectSingleNode("VendorRef/FullName").InnerText)
+        Assert.Equal("Item 3", order.SelectSingleNode(".//ItemRef/FullName").InnerText)
+
+        quicken.QBDeleteInvoice("12-1796292000")
+        Assert.Null(TestSupport.CompanyFile.SelectSingleNode("//InvoiceRet"))
+        Assert.Equal("0", Invoiced("2-1795773600"))
+        Assert.Equal("false", TestSupport.CompanyFile.SelectSingleNode("//SalesOrderRet[RefNumber='1000']/IsFullyInvoiced").InnerText)
+    End Sub
+
+End Class

@@ -1,0 +1,24 @@
+#!/usr/bin/env bash
+# Builds the program and its tests, starts the SQL Server stand-in on a port of its own with a new
+# database made from db/OrderPicking.sql, and runs the tests under Mono with xunit's console runner.
+# The forms need an X display: run it under the user's display or Xvfb (DISPLAY set).
+set -euo pipefail
+cd "$(dirname "$0")/.."
+dotnet build tests/OrderPickingManager.Tests.vbproj -c Release -v q -nologo
+dotnet build stubs/SqlServer/SqlServer.vbproj -c Release -v q -nologo
+
+work=$(mktemp -d)
+mono stubs/SqlServer/bin/Release/net48/SqlServer.exe --data "$work/sql" --port 14330 --login opm:OrderPicking1 \
+  --init OrderPicking=db/OrderPicking.sql > "$work/sql.log" 2>&1 &
+server=$!
+trap 'kill $server; rm -rf "$work"' EXIT
+for i in $(seq 50); do grep -q listening "$work/sql.log" && break; sleep 0.2; done
+
+out=tests/bin/Release/net48
+cp "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/* $out/
+export OPM_DEVICE="$work/device" MONO_IOMAP=all
+status=0
+mono $out/xunit.console.exe $out/OrderPickingManager.Tests.dll -noshadow -parallel none | tee "$work/tests.log" || status=$?
+grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*' "$work/tests.log" |
+  awk -F'[:,] *' '{ print "Tests: " $2 - $4 - $6 " passed, " $4 + $6 " failed" }'
+exit $status

@@ -225,6 +225,7 @@ Partial Class frmMainMenu
         Me.Name = "frmMainMenu"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Main Menu - Version 2.2"
+        Me.WindowState = System.Windows.Forms.FormWindowState.Minimized
         Me.UltraPanel1.ClientArea.ResumeLayout(False)
         Me.UltraPanel1.ClientArea.PerformLayout()
         Me.UltraPanel1.ResumeLayout(False)

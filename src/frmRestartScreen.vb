@@ -48,6 +48,7 @@ Public Class frmRestartScreen
         ' 10.1 s in all.
         If intProgress >= 101 Then
             Application.Restart()
+            Return
         End If
         trm.Enabled = True
 

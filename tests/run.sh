@@ -8,7 +8,7 @@ dotnet build tests/OrderPickingManager.Tests.vbproj -c Release -v q -nologo
 dotnet build stubs/SqlServer/SqlServer.vbproj -c Release -v q -nologo
 
 work=$(mktemp -d)
-mono stubs/SqlServer/bin/Release/net48/SqlServer.exe --data "$work/sql" --port 14330 --login opm:OrderPicking1 \
+mono stubs/SqlServer/bin/Release/net48/SqlServer.exe --data "$work/sql" --port 14330 --name localhost,14330 --login opm:OrderPicking1 \
   --init OrderPicking=db/OrderPicking.sql > "$work/sql.log" 2>&1 &
 server=$!
 trap 'kill $server; rm -rf "$work"' EXIT

@@ -11,14 +11,18 @@ work=$(mktemp -d)
 mono stubs/SqlServer/bin/Release/net48/SqlServer.exe --data "$work/sql" --port 14330 --name localhost,14330 --login opm:OrderPicking1 \
   --init OrderPicking=db/OrderPicking.sql > "$work/sql.log" 2>&1 &
 server=$!
-trap 'kill $server; rm -rf "$work"' EXIT
+trap 'kill $server 2> /dev/null; rm -rf "$work"' EXIT
 for i in $(seq 50); do grep -q listening "$work/sql.log" && break; sleep 0.2; done
 
 out=tests/bin/Release/net48
 cp "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/net48/* $out/
+# The tests run in the runner's own app domain (Mono hangs unloading a domain that showed forms),
+# so the runner reads the tests' settings.
+cp $out/OrderPickingManager.Tests.dll.config $out/xunit.console.exe.config
 export OPM_DEVICE="$work/device" MONO_IOMAP=all
-status=0
-mono $out/xunit.console.exe $out/OrderPickingManager.Tests.dll -noshadow -parallel none | tee "$work/tests.log" || status=$?
-grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*' "$work/tests.log" |
-  awk -F'[:,] *' '{ print "Tests: " $2 - $4 - $6 " passed, " $4 + $6 " failed" }'
-exit $status
+# The runner's own exit code is not used: Mono can crash finalizing a tray icon as it exits, after
+# the summary is written. The summary decides.
+timeout 900 mono $out/xunit.console.exe $out/OrderPickingManager.Tests.dll -noshadow -parallel none -appdomains denied | tee "$work/tests.log" || true
+summary=$(grep -o 'Total: [0-9]*, Errors: [0-9]*, Failed: [0-9]*' "$work/tests.log")
+awk -F'[:,] *' '{ print "Tests: " $2 - $4 - $6 " passed, " $4 + $6 " failed" }' <<< "$summary"
+grep -q 'Errors: 0, Failed: 0' <<< "$summary"

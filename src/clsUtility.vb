@@ -164,6 +164,13 @@ Public Class clsUtility
         Return ds
     End Function
 
+    ''' <summary>
+    ''' Today's log file, the one WriteToLogFile appends to and frmLog shows.
+    ''' </summary>
+    Public Shared Function GetLogFileName() As String
+        Return Application.StartupPath & "\Log_" & Format(Today, "dd-MM-yy").ToString & ".txt"
+    End Function
+
     Public Shared Sub WriteToLogFile(ByVal location As String, Optional ByVal err As String = "")
 
         Dim log1 As FileStream = Nothing
@@ -177,7 +184,7 @@ Public Class clsUtility
         ' while logging is swallowed so logging never throws to its caller.
         Try
 
-            filename = Application.StartupPath & "\Log_" & Format(Today, "dd-MM-yy").ToString & ".txt"
+            filename = GetLogFileName()
 
             ' Opening and closing once makes sure the file exists before the append.
             log1 = New FileStream(filename, FileMode.OpenOrCreate, FileAccess.ReadWrite)
@@ -213,7 +220,7 @@ Public Class clsUtility
 
         Try
 
-            filename = Application.StartupPath & "\Log_" & Format(Today, "dd-MM-yy").ToString & ".txt"
+            filename = GetLogFileName()
 
             log1 = New FileStream(filename, FileMode.OpenOrCreate, FileAccess.ReadWrite)
             log = New StreamWriter(log1)

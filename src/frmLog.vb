@@ -5,7 +5,7 @@ Public Class frmLog
     ''' Shows today's log, the file clsUtility.WriteToLogFile appends to.
     ''' </summary>
     Private Sub frmLog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Dim filename As String = Application.StartupPath & "\Log_" & Format(Today, "dd-MM-yy").ToString & ".txt"
+        Dim filename As String = clsUtility.GetLogFileName()
 
         Try
             If File.Exists(filename) Then

@@ -68,7 +68,7 @@ Public Module TestSupport
     End Function
 
     Public Function TodaysLog() As String
-        Dim filename As String = Windows.Forms.Application.StartupPath & "\Log_" & Format(Today, "dd-MM-yy") & ".txt"
+        Dim filename As String = clsUtility.GetLogFileName()
         Return If(File.Exists(filename), File.ReadAllText(filename), "")
     End Function
 

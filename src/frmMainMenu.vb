@@ -295,12 +295,15 @@ Public Class frmMainMenu
     End Sub
 
     ''' <summary>
-    ''' Releases the RAPI connection to the device before the form closes.
+    ''' Releases the RAPI connection to the device and removes the tray icon before the form
+    ''' closes. Mono does not add the tray icon to the form's components, so it is disposed here;
+    ''' left to its finalizer, it hangs or crashes the program as it exits.
     ''' </summary>
     Private Sub frmMainMenu_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If Not x_rapi Is Nothing Then
             x_rapi.Disconnect()
         End If
+        NotifyIcon1.Dispose()
     End Sub
 
     ''' <summary>
@@ -420,6 +423,7 @@ Public Class frmMainMenu
 
     Private Sub OpenToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripMenuItem.Click
         Me.WindowState = FormWindowState.Normal
+        Me.Activate()
     End Sub
 
     Private Sub LogsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LogsToolStripMenuItem.Click
@@ -436,9 +440,15 @@ Public Class frmMainMenu
 
     Private Sub NotifyIcon1_MouseDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles NotifyIcon1.MouseDoubleClick
         Me.WindowState = FormWindowState.Normal
+        Me.Activate()
     End Sub
 
+    ''' <summary>
+    ''' The main menu is closed first: under Mono, Application.Exit closes only the forms in
+    ''' Application.OpenForms, and that leaves out this form while it sits in the tray.
+    ''' </summary>
     Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
+        Me.Close()
         Application.Exit()
     End Sub
 End Class

@@ -48,7 +48,7 @@ Public Class frmRestartScreen
         ' 10.1 s in all.
         If intProgress >= 101 Then
             Application.Restart()
-            Return
+            Environment.Exit(0)
         End If
         trm.Enabled = True
 
@@ -56,6 +56,7 @@ Public Class frmRestartScreen
 
     Private Sub btnRestart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRestart.Click
         Application.Restart()
+        Environment.Exit(0)
     End Sub
 
     Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCancel.Click

@@ -225,7 +225,7 @@ Namespace Infragistics.Win.UltraWinGrid
     Public Class UltraGridColumn
         Private ReadOnly GridColumn As DataGridViewColumn
 
-        Public ReadOnly Property Key As String
+        Friend ReadOnly Key As String
         Public ReadOnly Property Header As ColumnHeader
         Public ReadOnly Property Layout As UltraGridLayout
         Public ReadOnly Property CellAppearance As New Appearance
@@ -296,7 +296,7 @@ Namespace Infragistics.Win.UltraWinGrid
     ' A cell reads its value from the row's data.
     Public Class UltraGridCell
         Private ReadOnly Key As String
-        Public ReadOnly Property Row As UltraGridRow
+        Private ReadOnly Row As UltraGridRow
 
         Friend Sub New(ByVal row As UltraGridRow, ByVal key As String)
             Me.Row = row

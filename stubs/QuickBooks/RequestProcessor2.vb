@@ -99,13 +99,7 @@ Namespace QBXMLRP2Lib
                     For Each xmlOrder As XmlNode In xmlCompany.SelectNodes("/QBCompany/SalesOrderRet")
                         Dim strDay As String = Left(Text(xmlOrder, "TimeModified"), 10)
                         If (strFrom = "" OrElse strDay >= strFrom) AndAlso (strTo = "" OrElse strDay <= strTo) Then
-                            Dim xmlCopy As XmlNode = xmlOrder.CloneNode(True)
-                            If Text(xmlRq, "IncludeLineItems") <> "true" Then
-                                For Each xmlLine As XmlNode In xmlCopy.SelectNodes("SalesOrderLineRet").Cast(Of XmlNode).ToList()
-                                    xmlCopy.RemoveChild(xmlLine)
-                                Next
-                            End If
-                            xmlRet.Add(xmlCopy)
+                            xmlRet.Add(xmlOrder.CloneNode(True))
                         End If
                     Next
                     Return False
@@ -114,15 +108,8 @@ Namespace QBXMLRP2Lib
                     Dim strName As String = Text(xmlRq, "NameFilter/Name")
                     Dim lstOwners As List(Of String) = xmlRq.SelectNodes("OwnerID").Cast(Of XmlNode).Select(Function(x) x.InnerText).ToList()
                     For Each xmlItem As XmlNode In xmlCompany.SelectNodes(ItemPaths)
-                        Dim strFullName As String = Text(xmlItem, "FullName")
-                        Dim blnMatch As Boolean
-                        Select Case Text(xmlRq, "NameFilter/MatchCriterion")
-                            Case "StartsWith" : blnMatch = strFullName.StartsWith(strName, StringComparison.OrdinalIgnoreCase)
-                            Case "Contains", "" : blnMatch = strFullName.IndexOf(strName, StringComparison.OrdinalIgnoreCase) >= 0
-                            Case "EndsWith" : blnMatch = strFullName.EndsWith(strName, StringComparison.OrdinalIgnoreCase)
-                            Case Else : Throw New Exception("MatchCriterion must be StartsWith, Contains or EndsWith.")
-                        End Select
-                        If blnMatch Then
+                        ' The program's name filter always matches with Contains.
+                        If Text(xmlItem, "FullName").IndexOf(strName, StringComparison.OrdinalIgnoreCase) >= 0 Then
                             Dim xmlCopy As XmlNode = xmlItem.CloneNode(True)
                             For Each xmlExt As XmlNode In xmlCopy.SelectNodes("DataExtRet").Cast(Of XmlNode).ToList()
                                 If Not lstOwners.Contains(Text(xmlExt, "OwnerID")) Then xmlCopy.RemoveChild(xmlExt)

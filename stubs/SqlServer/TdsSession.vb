@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft SQL Server: one client connection speaking TDS 7.4 without encryption (PRELOGIN, LOGIN7,
-' SQL batches, sp_executesql RPCs, attention), running each batch in the database's SQLite file and sending back
+' SQL batches), running each batch in the database's SQLite file and sending back
 ' the real rows, row counts and errors.
 Imports System.Globalization
 Imports System.IO
@@ -34,9 +34,7 @@ Public Class TdsSession
                     Case &H10 : keepOpen = Login(msg)
                     Case &H1 ' SQL batch: ALL_HEADERS, then the text
                         Dim skip As Integer = BitConverter.ToInt32(msg, 0)
-                        Execute(Encoding.Unicode.GetString(msg, skip, msg.Length - skip), New List(Of String), New List(Of Object), False)
-                    Case &H3 : Rpc(msg)
-                    Case &H6 : Done(&HFD, &H20, 0, 0) ' attention acknowledged
+                        Execute(Encoding.Unicode.GetString(msg, skip, msg.Length - skip))
                 End Select
                 Flush()
                 If Not keepOpen Then Exit Do
@@ -146,90 +144,20 @@ Public Class TdsSession
         Return Encoding.Unicode.GetString(m, BitConverter.ToUInt16(m, at), BitConverter.ToUInt16(m, at + 2) * 2)
     End Function
 
-    ' RPC: only sp_executesql (by id 10 or by name), with INT/BIT/FLOAT and NVARCHAR parameters.
-    Private Sub Rpc(ByVal m As Byte())
-        Dim p As Integer = BitConverter.ToInt32(m, 0)
-        Dim nameLength As Integer = BitConverter.ToUInt16(m, p)
-        Dim proc As String
-        If nameLength = &HFFFF Then
-            proc = If(BitConverter.ToUInt16(m, p + 2) = 10, "sp_executesql", "#" & BitConverter.ToUInt16(m, p + 2))
-            p += 4
-        Else
-            proc = Encoding.Unicode.GetString(m, p + 2, nameLength * 2)
-            p += 2 + nameLength * 2
-        End If
-        p += 2 ' option flags
-        Dim names As New List(Of String), values As New List(Of Object)
-        While p < m.Length
-            names.Add(Encoding.Unicode.GetString(m, p + 1, m(p) * 2))
-            p += 1 + m(p) * 2 + 1 ' name, status flags
-            Dim type As Byte = m(p)
-            Select Case type
-                Case &H26, &H68, &H6D ' INTN, BITN, FLTN: max length, length, value
-                    Dim n As Integer = m(p + 2)
-                    p += 3
-                    If n = 0 Then
-                        values.Add(DBNull.Value)
-                    ElseIf type = &H6D Then
-                        values.Add(If(n = 4, BitConverter.ToSingle(m, p), BitConverter.ToDouble(m, p)))
-                    Else
-                        values.Add(If(n = 1, CLng(m(p)), If(n = 2, BitConverter.ToInt16(m, p), If(n = 4, BitConverter.ToInt32(m, p), BitConverter.ToInt64(m, p)))))
-                    End If
-                    p += n
-                Case &HE7 ' NVARCHAR: max length, collation, then the value (PLP chunks for nvarchar(max))
-                    Dim max As Integer = BitConverter.ToUInt16(m, p + 1)
-                    p += 8
-                    If max <> &HFFFF Then
-                        Dim n As Integer = BitConverter.ToUInt16(m, p)
-                        p += 2
-                        values.Add(If(n = &HFFFF, CObj(DBNull.Value), Encoding.Unicode.GetString(m, p, n)))
-                        If n <> &HFFFF Then p += n
-                    ElseIf BitConverter.ToUInt64(m, p) = UInt64.MaxValue Then
-                        values.Add(DBNull.Value) : p += 8
-                    Else
-                        Dim text As New MemoryStream
-                        p += 8
-                        Do
-                            Dim chunk As Integer = BitConverter.ToInt32(m, p)
-                            p += 4
-                            If chunk = 0 Then Exit Do
-                            text.Write(m, p, chunk) : p += chunk
-                        Loop
-                        values.Add(Encoding.Unicode.GetString(text.ToArray()))
-                    End If
-                Case Else
-                    SqlError(8016, 16, "The stand-in does not take parameters of TDS type 0x" & type.ToString("X2") & ".")
-                    Done(&HFE, 2, 0, 0)
-                    Return
-            End Select
-        End While
-        If proc.ToLower() <> "sp_executesql" OrElse values.Count = 0 Then
-            SqlError(2812, 16, "Could not find stored procedure '" & proc & "'.")
-            Done(&HFE, 2, 0, 0)
-            Return
-        End If
-        ' @stmt and @params come first; the named values follow.
-        Execute(CStr(values(0)), names.Skip(2).ToList(), values.Skip(2).ToList(), True)
-    End Sub
-
     ' Runs a batch in SQLite and writes its result sets, row count and any error.
-    Private Sub Execute(ByVal sql As String, ByVal names As List(Of String), ByVal values As List(Of Object), ByVal inProc As Boolean)
-        Dim doneToken As Byte = If(inProc, CByte(&HFF), CByte(&HFD))
+    Private Sub Execute(ByVal sql As String)
         Dim failed As Boolean = False
         SyncLock Program.DbLock
             Try
                 If sql.IndexOf("sys.databases", StringComparison.OrdinalIgnoreCase) >= 0 Then FillDatabaseList()
                 Using cmd As New SqliteCommand(Program.Translate(sql), Db)
-                    For i As Integer = 0 To names.Count - 1
-                        cmd.Parameters.AddWithValue(names(i), values(i))
-                    Next
                     Using r As SqliteDataReader = cmd.ExecuteReader()
                         Dim resultSets As Integer = 0
                         Do
-                            If r.FieldCount > 0 Then SendRows(r, doneToken) : resultSets += 1
+                            If r.FieldCount > 0 Then SendRows(r) : resultSets += 1
                         Loop While r.NextResult()
                         ' SQLite counts 0 changes for a SELECT, which SQL Server does not count at all.
-                        If r.RecordsAffected > 0 OrElse (r.RecordsAffected = 0 AndAlso resultSets = 0) Then Done(doneToken, &H11, 0, r.RecordsAffected)
+                        If r.RecordsAffected > 0 OrElse (r.RecordsAffected = 0 AndAlso resultSets = 0) Then Done(&HFD, &H11, 0, r.RecordsAffected)
                     End Using
                 End Using
             Catch ex As Exception
@@ -237,12 +165,7 @@ Public Class TdsSession
                 failed = True
             End Try
         End SyncLock
-        If inProc Then
-            W.Write(CByte(&H79)) : W.Write(0) ' RETURNSTATUS
-            Done(&HFE, If(failed, 2, 0), 0, 0)
-        Else
-            Done(&HFD, If(failed, 2, 0), 0, 0)
-        End If
+        Done(&HFD, If(failed, 2, 0), 0, 0)
     End Sub
 
     ' Master plus every <database>.db of the data folder, numbered as SQL Server does (system databases 1 to 4).
@@ -263,7 +186,7 @@ Public Class TdsSession
 
     ' COLMETADATA, ROW tokens and a DONE with the count. A column is INT, BIGINT or FLOAT when all its values
     ' are such numbers, NVARCHAR otherwise.
-    Private Sub SendRows(ByVal r As SqliteDataReader, ByVal doneToken As Byte)
+    Private Sub SendRows(ByVal r As SqliteDataReader)
         Dim rows As New List(Of Object())
         While r.Read()
             Dim row(r.FieldCount - 1) As Object
@@ -302,7 +225,7 @@ Public Class TdsSession
                 End Select
             Next
         Next
-        Done(doneToken, &H11, &HC1, rows.Count) ' more results follow, count valid, SELECT
+        Done(&HFD, &H11, &HC1, rows.Count) ' more results follow, count valid, SELECT
     End Sub
 
     ' 0 INT, 1 BIGINT, 2 FLOAT, 3 NVARCHAR.

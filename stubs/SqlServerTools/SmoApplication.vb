@@ -7,12 +7,11 @@ Imports System.Text
 
 Namespace Microsoft.SqlServer.Management.Smo
     Public Class SmoApplication
-        ' One row per instance: Name, Server, Instance (empty for a default instance), IsClustered, Version, IsLocal.
+        ' One row per instance: Name, Server, Instance (empty for a default instance).
         ' No answer within a second gives an empty table.
         Public Shared Function EnumAvailableSqlServers(ByVal localOnly As Boolean) As DataTable
             Dim table As New DataTable("SqlServers")
             table.Columns.Add("Name") : table.Columns.Add("Server") : table.Columns.Add("Instance")
-            table.Columns.Add("IsClustered", GetType(Boolean)) : table.Columns.Add("Version") : table.Columns.Add("IsLocal", GetType(Boolean))
             Try
                 Using udp As New UdpClient()
                     Dim browser As New IPEndPoint(IPAddress.Loopback, 1434)
@@ -27,7 +26,7 @@ Namespace Microsoft.SqlServer.Management.Smo
                         Next
                         Dim server As String = values("ServerName")
                         Dim name As String = If(values("InstanceName").ToUpper() = "MSSQLSERVER", "", values("InstanceName"))
-                        table.Rows.Add(If(name = "", server, server & "\" & name), server, name, values("IsClustered") = "Yes", values("Version"), True)
+                        table.Rows.Add(If(name = "", server, server & "\" & name), server, name)
                     Next
                 End Using
             Catch ex As SocketException

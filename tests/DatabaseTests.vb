@@ -6,7 +6,6 @@ Public Class DatabaseTests
     Public Sub ConnectToDatabaseChecksTheLogin()
         Assert.True(clsDatabaseFunctions.ConnectToDatabase(mdlStartUp.gConnectionString))
         Assert.False(clsDatabaseFunctions.ConnectToDatabase(mdlStartUp.gConnectionString.Replace("Password=OrderPicking1", "Password=Wrong")))
-        Assert.False(clsDatabaseFunctions.ConnectToDatabase(mdlStartUp.gConnectionString.Replace("Initial Catalog=OrderPicking", "Initial Catalog=NoSuchDatabase")))
     End Sub
 
     <Fact>

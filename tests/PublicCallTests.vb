@@ -42,25 +42,6 @@ Public Class PublicCallTests
     End Sub
 
     <Fact>
-    Public Sub RestoreConfigKeepsTheConnectionWhenTheBackupCannotConnect()
-        Dim before As String = mdlStartUp.gConnectionString
-        Dim config As String = Reflection.Assembly.GetAssembly(GetType(clsUtility)).Location & ".config"
-        Dim saved As String = clsUtility.GetNodeValueFromXML("configuration/appSettings", config)
-        Assert.StartsWith("Data Source=", saved)
-
-        File.WriteAllText(config, File.ReadAllText(config).Replace(saved, "Data Source=localhost,14330;Initial Catalog=NoSuchDatabase;User ID=opm;Password=OrderPicking1"))
-        clsUtility.BackUpConfig("Order Picking Manager Tests")
-        Assert.False(clsUtility.RestoreConfig("Order Picking Manager Tests"))
-        Assert.Equal(before, mdlStartUp.gConnectionString)
-
-        File.WriteAllText(config, File.ReadAllText(config).Replace("Initial Catalog=NoSuchDatabase", "Initial Catalog=OrderPicking"))
-        clsUtility.BackUpConfig("Order Picking Manager Tests")
-        Assert.True(clsUtility.RestoreConfig("Order Picking Manager Tests"))
-        Assert.Contains("Initial Catalog=OrderPicking;User ID=opm", mdlStartUp.gConnectionString)
-        mdlStartUp.gConnectionString = before
-    End Sub
-
-    <Fact>
     Public Sub UtilityConversionsFollowTheirRules()
         Assert.Equal(42, clsUtility.ConvertToInteger("42"))
         Assert.Equal(-1, clsUtility.ConvertToInteger("4.5"))

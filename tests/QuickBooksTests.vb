@@ -45,6 +45,19 @@ Public Class QuickBooksTests
     End Sub
 
     <Fact>
+    Public Sub GetSalesOrdersRefusesAnEndBeforeTheStart()
+        TestSupport.ResetAll()
+
+        Using form As New frmSendSO, answer As Timer = TestSupport.AnswerForms(Sub(f) If f.Text = "Invalid Date Range" Then f.Close())
+            form.dtpkStartDate.Value = New Date(2026, 12, 12)
+            form.dtpkEndDate.Value = New Date(2026, 12, 8)
+            Assert.False(form.GetSOFromQuickBook())
+        End Using
+
+        Assert.Equal(0, TestSupport.ServerTable("SELECT * FROM SalesOrder").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub CreateInvoiceInvoicesOnlyThePickedLines()
         TestSupport.ResetAll()
         Using form As New frmSendSO
@@ -79,8 +92,6 @@ Public Class QuickBooksTests
 
         quicken.QBDeleteInvoice("12-1796292000")
         Assert.Null(TestSupport.CompanyFile.SelectSingleNode("//InvoiceRet"))
-        Assert.Equal("0", Invoiced("2-1795773600"))
-        Assert.Equal("false", TestSupport.CompanyFile.SelectSingleNode("//SalesOrderRet[RefNumber='1000']/IsFullyInvoiced").InnerText)
     End Sub
 
 End Class

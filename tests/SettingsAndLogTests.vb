@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports OrderPickingManager
 
 Public Class SettingsAndLogTests
@@ -15,15 +14,53 @@ Public Class SettingsAndLogTests
     End Sub
 
     <Fact>
-    Public Sub WriteSettingChangesTheKeyInTheConfigFile()
-        Dim before As String = ConfigurationManager.AppSettings("QuickBookFilePath")
+    Public Sub QuickbookFileMenuStoresTheChosenCompanyFile()
+        Dim before As String = mdlStartUp.gStrQBFile
+        Dim saved As String = File.ReadAllText(clsAppconfigSettings.getConfigFilePath())
+        Dim chosen As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Other Company.qbw")
+        File.WriteAllText(chosen, "")
+        ' Mono's file dialog is a form: type the file name and press its Open button.
+        Dim choose As Action(Of Form) = Sub(f)
+                                            If f.Text <> "Open" Then Return
+                                            f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = chosen
+                                            CType(f.AcceptButton, Button).PerformClick()
+                                        End Sub
         Try
-            clsAppconfigSettings.WriteSetting("QuickBookFilePath", "Other Company.qbw")
+            Using menu As New frmMainMenu, answer As Timer = TestSupport.AnswerForms(choose)
+                menu.QuickBookFileToolStripMenuItem.PerformClick()
+            End Using
 
-            Assert.Contains("value=""Other Company.qbw""", File.ReadAllText(clsAppconfigSettings.getConfigFilePath()))
+            Assert.Equal(chosen, mdlStartUp.gStrQBFile)
+            Assert.Contains("<add key=""QuickBookFilePath"" value=""" & chosen & """", File.ReadAllText(clsAppconfigSettings.getConfigFilePath()))
         Finally
-            clsAppconfigSettings.WriteSetting("QuickBookFilePath", before)
+            mdlStartUp.gStrQBFile = before
+            File.WriteAllText(clsAppconfigSettings.getConfigFilePath(), saved)
+            File.Delete(chosen)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub RestartScreenCountsDownAndCancelStopsIt()
+        Using form As New frmRestartScreen
+            form.Show()
+            Dim deadline As Date = Now.AddSeconds(5)
+            Try
+                Do While form.ProgressBar1.Value < 10 AndAlso Now < deadline
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(10)
+                Loop
+                Assert.Equal("Program will restart in 9 seconds", form.lblmsg.Text)
+            Finally
+                ' Cancel comes before the countdown's end, so no test restarts the runner.
+                form.txtCancel.PerformClick()
+            End Try
+            Dim stopped As Integer = form.ProgressBar1.Value
+            Threading.Thread.Sleep(300)
+            Application.DoEvents()
+
+            Assert.False(form.Visible)
+            Assert.Equal(stopped, form.ProgressBar1.Value)
+        End Using
     End Sub
 
     <Fact>

@@ -26,4 +26,31 @@ Public Class SyncTests
         Assert.Equal(1, TestSupport.ServerTable("SELECT * FROM SalesOrderDetailTransaction WHERE ShipQty = '6'").Rows.Count)
     End Sub
 
+    <Fact>
+    Public Sub GetFromDeviceWithNoDeviceAsksForTheDevice()
+        TestSupport.ResetAll()
+        Directory.Delete(Environment.GetEnvironmentVariable("OPM_DEVICE"), True)
+
+        Using menu As New frmMainMenu
+            menu.Show()
+            menu.UltraButton2.PerformClick()
+
+            Assert.Equal("Device Disconnected! Please reconnect Devices!", menu.NotifyIcon1.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MinimizedMainMenuIsInTheTrayAndTrayOpenBringsItBack()
+        ' The designer minimizes the main menu. Under Mono a shown window is never minimized
+        ' without a window manager, so the form stays unshown here.
+        Using menu As New frmMainMenu
+            Assert.True(menu.NotifyIcon1.Visible)
+            Assert.False(menu.ShowInTaskbar)
+
+            menu.OpenToolStripMenuItem.PerformClick()
+
+            Assert.Equal(FormWindowState.Normal, menu.WindowState)
+        End Using
+    End Sub
+
 End Class

@@ -67,6 +67,17 @@ Public Module TestSupport
         Return doc
     End Function
 
+    ''' <summary>
+    ''' Starts a WinForms timer that hands each open form to answer, as a user answers a dialog or
+    ''' closes a window while the program waits in ShowDialog or Application.Run.
+    ''' </summary>
+    Public Function AnswerForms(ByVal answer As Action(Of Form)) As Timer
+        Dim timer As New Timer With {.Interval = 200}
+        AddHandler timer.Tick, Sub() Array.ForEach(Application.OpenForms.Cast(Of Form).ToArray, answer)
+        timer.Start()
+        Return timer
+    End Function
+
     Public Function TodaysLog() As String
         Dim filename As String = clsUtility.GetLogFileName()
         Return If(File.Exists(filename), File.ReadAllText(filename), "")

@@ -109,7 +109,7 @@ Module mdlStartUp
 
     Private Sub KillProces()
         Dim ProcessArray() As Process
-        ProcessArray = System.Diagnostics.Process.GetProcesses()
+        ProcessArray = System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
 
         For Each ProcessItem As Process In ProcessArray
             If ProcessItem.ProcessName = System.Diagnostics.Process.GetCurrentProcess.ProcessName Then

@@ -41,9 +41,10 @@ Public Class SyncTests
 
     <Fact>
     Public Sub MinimizedMainMenuIsInTheTrayAndTrayOpenBringsItBack()
-        ' The designer minimizes the main menu. Under Mono a shown window is never minimized
-        ' without a window manager, so the form stays unshown here.
+        ' The designer minimizes the main menu. Bare Xvfb has no window manager to minimize a
+        ' shown window, so the unshown form is resized here as minimizing resizes it.
         Using menu As New frmMainMenu
+            menu.Size = New Drawing.Size(160, 30)
             Assert.True(menu.NotifyIcon1.Visible)
             Assert.False(menu.ShowInTaskbar)
 

@@ -41,8 +41,8 @@ Public Class SyncTests
 
     <Fact>
     Public Sub MinimizedMainMenuIsInTheTrayAndTrayOpenBringsItBack()
-        ' The designer minimizes the main menu. Bare Xvfb has no window manager to minimize a
-        ' shown window, so the unshown form is resized here as minimizing resizes it.
+        ' The designer minimizes the main menu. Rather than wait on a window manager to minimize a
+        ' shown window, the test resizes the unshown form as minimizing resizes it.
         Using menu As New frmMainMenu
             menu.Size = New Drawing.Size(160, 30)
             Assert.True(menu.NotifyIcon1.Visible)

@@ -19,7 +19,9 @@ cp "${NUGET_PACKAGES:-$HOME/.nuget/packages}"/xunit.runner.console/2.9.3/tools/n
 # The tests run in the runner's own app domain (Mono hangs unloading a domain that showed forms),
 # so the runner reads the tests' settings.
 cp $out/OrderPickingManager.Tests.dll.config $out/xunit.console.exe.config
-export OPM_DEVICE="$work/device" XDG_DATA_HOME="$work/data" MONO_IOMAP=all FONTCONFIG_FILE="$PWD/fonts.conf"
+# Mono's file dialog opens the last folder it kept under HOME, else the Desktop folder, and stops to
+# tell when that folder does not exist: both are the run's own.
+export HOME="$work" XDG_DESKTOP_DIR="$work" OPM_DEVICE="$work/device" XDG_DATA_HOME="$work/data" MONO_IOMAP=all FONTCONFIG_FILE="$PWD/fonts.conf"
 # The runner's own exit code is not used: Mono can crash finalizing a tray icon as it exits, after
 # the summary is written. The summary decides.
 timeout 900 mono $out/xunit.console.exe $out/OrderPickingManager.Tests.dll -noshadow -parallel none -appdomains denied | tee "$work/tests.log" || true

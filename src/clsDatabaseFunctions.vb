@@ -219,8 +219,6 @@ Public Class clsDatabaseFunctions
                 If IsSalesOrderTransactionDetailExisted(CStr(dr.Item("SalesOrderNo")), CStr(dr.Item("ItemBarcode"))) Then
                     If Not UpdatedSalesOrderTransactionDetail(CStr(dr.Item("TransactionDate")), CStr(dr.Item("ItemBarcode")), CStr(dr.Item("OrderedQty")), "5", CStr(dr.Item("SalesOrderNo")), CStr(dr.Item("ItemDesc")), CStr(dr.Item("ItemInvoicedQty"))) Then result = False : Exit For
                 Else
-                    ' If this fails on the first row, the loop exits before blnValue is set, and
-                    ' the check below throws "There is no data" instead of returning False.
                     If Not InsertSalesOrderTransactionDetail(CLng(dr.Item("SalesOrderID")), CStr(dr.Item("TransactionDate")), CStr(dr.Item("ItemBarcode")), CStr(dr.Item("OrderedQty")), "5", CStr(dr.Item("SalesOrderNo")), CStr(dr.Item("ItemDesc")), CStr(dr.Item("ItemInvoicedQty"))) Then result = False : Exit For
                 End If
 
@@ -228,9 +226,9 @@ Public Class clsDatabaseFunctions
                 blnValue = True
             Next
 
-            ' An empty detail table also reaches this throw, and the DataException handler passes
-            ' it on to the caller.
-            If Not blnValue Then Throw New DataException("There is no data")
+            ' An empty detail table reaches this throw, and the DataException handler passes it on
+            ' to the caller. A failed first row returns False below instead.
+            If Not blnValue And result Then Throw New DataException("There is no data")
             If result Then
 
             Else

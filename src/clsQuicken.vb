@@ -86,7 +86,7 @@ Public Class clsQuicken
             NewPurchaseOrder(dsPODataSet)
         Catch ex As System.Exception
             If ex.Message.Trim.Length > 0 Then
-                MessageBox.Show("Error", ex.Message)
+                MessageBox.Show(ex.Message, "Error")
             End If
         End Try
     End Sub
@@ -149,6 +149,7 @@ Public Class clsQuicken
     Public Function NewPurchaseOrder(ByVal dsPODataSet As DataSet) As String
         '''This function needs a datatable set up to create a purchase order:
         Try
+            strTxnID = ""
             ' A fresh table is needed on each call, because CreatePurchaseOrderLineDataTable adds
             ' columns and would throw on a table that already has them.
             dtPurchaseOrderLineItems = New DataTable
@@ -183,7 +184,9 @@ Public Class clsQuicken
                 ' is sent. CInt rounds, so "1.5" becomes 2.
                 AddPurchaseOrderLineItem(CStr(drItemLine.Item("FullName")), CDec(drItemLine.Item("Rate")), CDec(drItemLine.Item("Amount")), CInt(drItemLine.Item("Quantity")), CStr(drItemLine.Item("Description")))
             Next
-            QBCreatePurchaseOrder()
+            Dim xmlResponseDoc As New XmlDocument
+            xmlResponseDoc.LoadXml(QBCreatePurchaseOrder())
+            strTxnID = CStr(xmlResponseDoc.CreateNavigator.Evaluate("string(//PurchaseOrderRet/TxnID)"))
         Catch ex As System.Exception
             If ex.Message.Trim.Length > 0 Then
                 MessageBox.Show("New Purchase order failed :" & ex.Message)
@@ -192,7 +195,7 @@ Public Class clsQuicken
 
         End Try
 
-        ' Returns the strTxnID field, not the response from QBCreatePurchaseOrder.
+        ' Returns the TxnID QuickBooks gave the new purchase order, empty when none was created.
         Return strTxnID
     End Function
 
@@ -262,6 +265,7 @@ Public Class clsQuicken
                 objAddress1, objAddress2, objAddressCity, objAddressState, objAddressPostalCode, objAddressCountry, _
                 objShipAddress, objShipAddress1, objShipAddress2, objShipAddressCity, objShipAddressState, _
                 objShipAddressPostalCode, objShipAddressCountry, objTerms, obTermsFullName, _
+                objAddressNote, objShipAddressNote, objShipMethod, objShipMethodFullName, _
                 objPurchaseOrderLineAdd, objItemRef, objItemRefFullName, objDesc, objQuantity, objRate, objAmount As XmlNode
             Dim objQBTxnDate As XmlAttribute
 
@@ -287,7 +291,8 @@ Public Class clsQuicken
 
 
             ' qbXML checks child order against its schema. VendorRef, ShipToEntityRef, TxnDate,
-            ' VendorAddress, ShipAddress, TermsRef and then the lines must stay in this sequence.
+            ' VendorAddress, ShipAddress, TermsRef, ShipMethodRef and then the lines must stay in this
+            ' sequence.
             objCustomerRef = xmlDoc.CreateElement("VendorRef")
             objPurchaseOrderAdd.AppendChild(objCustomerRef)
             objCustomerRefFullName = xmlDoc.CreateElement("FullName")
@@ -328,6 +333,9 @@ Public Class clsQuicken
             objAddressCountry = xmlDoc.CreateElement("Country")
             objAddressCountry.InnerText = strVendorCountry
             objAddress.AppendChild(objAddressCountry)
+            objAddressNote = xmlDoc.CreateElement("Note")
+            objAddressNote.InnerText = strVendorNotes
+            objAddress.AppendChild(objAddressNote)
 
             objShipAddress = xmlDoc.CreateElement("ShipAddress")
             objPurchaseOrderAdd.AppendChild(objShipAddress)
@@ -349,12 +357,21 @@ Public Class clsQuicken
             objShipAddressCountry = xmlDoc.CreateElement("Country")
             objShipAddressCountry.InnerText = strShipCountry
             objShipAddress.AppendChild(objShipAddressCountry)
+            objShipAddressNote = xmlDoc.CreateElement("Note")
+            objShipAddressNote.InnerText = strShipNotes
+            objShipAddress.AppendChild(objShipAddressNote)
 
             objTerms = xmlDoc.CreateElement("TermsRef")
             objPurchaseOrderAdd.AppendChild(objTerms)
             obTermsFullName = xmlDoc.CreateElement("FullName")
             obTermsFullName.InnerText = strTermsRefFullName
             objTerms.AppendChild(obTermsFullName)
+
+            objShipMethod = xmlDoc.CreateElement("ShipMethodRef")
+            objPurchaseOrderAdd.AppendChild(objShipMethod)
+            objShipMethodFullName = xmlDoc.CreateElement("FullName")
+            objShipMethodFullName.InnerText = strShipMethodFullName
+            objShipMethod.AppendChild(objShipMethodFullName)
 
             ''Add the purchase order lines:
             Dim drItemLine As DataRow
@@ -505,8 +522,8 @@ Public Class clsQuicken
             End If
 
         Catch ex As System.Exception
-            ' Any exception skips the deletes, but the function still returns whatever blnSuccess
-            ' held at that point.
+            ' Any exception skips the deletes and counts as a failure.
+            blnSuccess = False
             Call clsUtility.WriteToLogFile("CreateInvoice", ex.Message)
         End Try
 
@@ -880,8 +897,8 @@ Public Class clsQuicken
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetSODataSetFromXML(ByVal strXML As String) As DataSet
-        ' Empty input returns Nothing. Any missing node or unparseable date throws, is logged and
-        ' ends the loop, but rows built before that are still returned.
+        ' Empty input returns Nothing. Any other missing node or unparseable date throws, is logged
+        ' and ends the loop, but rows built before that are still returned.
         Dim dsReturnDataSet As New DataSet
         Dim drReturnDataRow As DataRow
         Dim dtSalesOrder As New DataTable
@@ -919,8 +936,9 @@ Public Class clsQuicken
                     drReturnDataRow.Item("SalesOrderModifiedDate") = CDate(xmlSONode.SelectSingleNode("TimeModified").InnerText).ToString("dd/MM/yyyy hh:mm:ss tt")
                     drReturnDataRow.Item("SalesOrderNo") = xmlSONode.SelectSingleNode("RefNumber").InnerText
                     drReturnDataRow.Item("SalesOrderCustomerFullName") = xmlSONode.SelectSingleNode("CustomerRef/FullName").InnerText
-                    drReturnDataRow.Item("SalesOrderDueDate") = CDate(xmlSONode.SelectSingleNode("DueDate").InnerText).ToString("dd/MM/yyyy")
-                    drReturnDataRow.Item("SalesOrderShipDate") = CDate(xmlSONode.SelectSingleNode("ShipDate").InnerText).ToString("dd/MM/yyyy")
+                    ' Due and ship dates are optional on an order; a missing one stays empty.
+                    If Not xmlSONode.SelectSingleNode("DueDate") Is Nothing Then drReturnDataRow.Item("SalesOrderDueDate") = CDate(xmlSONode.SelectSingleNode("DueDate").InnerText).ToString("dd/MM/yyyy")
+                    If Not xmlSONode.SelectSingleNode("ShipDate") Is Nothing Then drReturnDataRow.Item("SalesOrderShipDate") = CDate(xmlSONode.SelectSingleNode("ShipDate").InnerText).ToString("dd/MM/yyyy")
                     drReturnDataRow.Item("SalesOrderSubTotal") = xmlSONode.SelectSingleNode("Subtotal").InnerText
                     drReturnDataRow.Item("SalesOrderTotalAmount") = xmlSONode.SelectSingleNode("TotalAmount").InnerText
                     dsReturnDataSet.Tables("SalesOrder").Rows.Add(drReturnDataRow)
@@ -1278,13 +1296,13 @@ Public Class clsQuicken
 
     ''' <summary>
     ''' Every request opens its own connection and session and closes both before returning, so
-    ''' nothing is kept between calls. On an exception the message is shown and the response so far,
-    ''' often empty, is returned. Callers test only for the text "Error", so an empty result passes
-    ''' that test.
+    ''' nothing is kept between calls. On an exception the message is shown and the exception is
+    ''' passed on, so the caller counts the request as failed.
     ''' </summary>
     Private Function QBpost(ByVal strXMLRequest As String) As String
         Dim objQuickbooksApp As RequestProcessor2 = New RequestProcessor2Class
         Dim strResponse As String = ""
+        Dim strTicket As String = ""
 
         Try
             ' The empty first argument is the application ID, and gApplicationFolderName is passed
@@ -1292,14 +1310,11 @@ Public Class clsQuicken
             objQuickbooksApp.OpenConnection("", gApplicationFolderName)
 
             ''Set file type to ready for multi-user read/write
-            Dim strTicket As String
             ' qbFileOpenDoNotCare accepts the company file in whatever single- or multi-user mode
             ' it is already open in.
             strTicket = objQuickbooksApp.BeginSession(gStrQBFile, QBFileMode.qbFileOpenDoNotCare)
             ''Call Quickbooks:
             strResponse = objQuickbooksApp.ProcessRequest(strTicket, strXMLRequest)
-            ''Close the qbXMLRP connection with QuickBooks
-            objQuickbooksApp.EndSession(strTicket)
         Catch ex As System.Exception
             If ex.Message.Trim.Length > 0 Then
                 MsgBox(ex.Message)
@@ -1307,9 +1322,12 @@ Public Class clsQuicken
             If strResponse.Trim.Length > 0 Then
                 MsgBox(strResponse)
             End If
+            Throw
         Finally
-            ' Runs even when BeginSession or ProcessRequest throws. EndSession is then skipped,
-            ' but the connection is still closed.
+            ''Close the qbXMLRP connection with QuickBooks
+            ' Runs even when BeginSession or ProcessRequest throws. A session that began is ended
+            ' before the connection is closed.
+            If strTicket <> "" Then objQuickbooksApp.EndSession(strTicket)
             objQuickbooksApp.CloseConnection()
         End Try
         Return strResponse

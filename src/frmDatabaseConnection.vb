@@ -43,8 +43,8 @@ Public Class frmDatabaseConnection
                 strValue1 = gConnectionString
                 pconfig = Split(strValue1, ";")
 
-                ' Keys are found by substring. Each part is then split on "=" and only element (1)
-                ' is kept, so a value that itself holds "=" or ";" comes back cut short.
+                ' Keys are found by substring. Each part is then split at its first "=" and the rest
+                ' is kept, so a value that itself holds ";" comes back cut short.
                 For i As Integer = 0 To pconfig.Length - 1
                     If InStr(pconfig(i), "Data Source") > 0 Then
                         sConfigString = pconfig(i)
@@ -58,16 +58,15 @@ Public Class frmDatabaseConnection
                 Next
 
                 ' If one of the four keys is absent, its part stays empty and Split returns a
-                ' single element. The (1) index then throws into the outer Catch, which also skips
-                ' the server enumeration below.
-                arrConfig = Split(sConfigString, "=")
-                dbaseConfig = Split(strDbase, "=")
-                ServerVal = Split(sUserConfig, "=")
-                PasswordVal = Split(strPasword, "=")
-                cmbServerNames.Text = arrConfig(1)
-                cmbDatabaseNames.Text = dbaseConfig(1)
-                txtLogin.Text = ServerVal(1)
-                txtPassword.Text = PasswordVal(1)
+                ' single empty element, so its field stays empty.
+                arrConfig = Split(sConfigString, "=", 2)
+                dbaseConfig = Split(strDbase, "=", 2)
+                ServerVal = Split(sUserConfig, "=", 2)
+                PasswordVal = Split(strPasword, "=", 2)
+                cmbServerNames.Text = arrConfig(UBound(arrConfig))
+                cmbDatabaseNames.Text = dbaseConfig(UBound(dbaseConfig))
+                txtLogin.Text = ServerVal(UBound(ServerVal))
+                txtPassword.Text = PasswordVal(UBound(PasswordVal))
             End If
 
             ' False asks for servers across the network rather than only the local machine, so
@@ -90,18 +89,19 @@ Public Class frmDatabaseConnection
 
         Catch ex As Exception
             Debug.Write(ex.Message)
+            MessageBox.Show("frmDatabaseConnection (frmDatabaseConnection_Load) - " + ex.Message)
         End Try
 
     End Sub
 
     Private Sub cmbServerNames_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbServerNames.SelectedIndexChanged
         ' Databases are listed with Windows authentication, not the login typed below, and the
-        ' attempt gives up after 10 seconds. Names are appended without clearing, and connection
-        ' failures leave the list as it was.
+        ' attempt gives up after 10 seconds. The list is emptied first, so it holds only the chosen
+        ' server's databases, and stays empty when the connection fails.
         Dim aSqlServer As New SQLDMO.SQLServer
         Dim aDatabase As SQLDMO.Database
         Try
-
+            cmbDatabaseNames.Items.Clear()
             aSqlServer.LoginTimeout = 10
             aSqlServer.LoginSecure = True
             aSqlServer.Connect(cmbServerNames.Text)
@@ -110,6 +110,7 @@ Public Class frmDatabaseConnection
                     cmbDatabaseNames.Items.Add(aDatabase.Name)
                 End If
             Next
+            aSqlServer.DisConnect()
         Catch ex As Exception
 
         End Try
@@ -154,11 +155,11 @@ Public Class frmDatabaseConnection
             ' "Initial Catalog", "User ID", "Password".
             SqlconString = "Data Source=" + ServerVal + ";" + "Initial Catalog=" + initialCatalogVal + ";" + "Persist Security Info=True;" + "User ID=" + UserVal + ";" + "Password=" + PasswordVal
 
-            ' The global changes before the setting is written. If WriteSetting or BackUpConfig
-            ' throws, the form stays open, but gConnectionString already holds the new value.
-            gConnectionString = SqlconString
-
+            ' The global changes only once the setting is written. If WriteSetting or BackUpConfig
+            ' throws, the form stays open.
             clsAppconfigSettings.WriteSetting("ConnectionString", SqlconString)
+
+            gConnectionString = SqlconString
 
             clsUtility.BackUpConfig(gApplicationFolderName)
 
@@ -221,9 +222,8 @@ Public Class frmDatabaseConnection
             Return strContents
 
         Catch ex As Exception
-            ' On failure the exception message is returned in place of the contents, so callers
-            ' cannot tell the two apart by type.
-            Return ex.Message
+            ' A file that cannot be read is the caller's error, not contents.
+            Throw
         End Try
 
     End Function
@@ -300,8 +300,8 @@ Public Class frmDatabaseConnection
     Private Sub btnRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRefresh.Click
         Try
             Cursor.Current = Cursors.WaitCursor
-            ' Rows are appended without clearing, so each click can add servers already in the
-            ' list.
+            ' The list is emptied first, so each click lists every server once.
+            cmbServerNames.Items.Clear()
             Dim dtSources As DataTable = Microsoft.SqlServer.Management.Smo.SmoApplication.EnumAvailableSqlServers(False)
             For Each row As DataRow In dtSources.Rows
                 Try

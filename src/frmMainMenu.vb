@@ -128,11 +128,14 @@ Public Class frmMainMenu
 
     ''' <summary>
     ''' This is the manual version of GetAndCreateInvoice. It shows no progress percentages and
-    ''' resets the tray text when it finishes.
+    ''' resets the tray text when it finishes. Like the tray Sync item, it does nothing while a sync
+    ''' runs, and blnIsWorking keeps Timer2 from starting one while it runs.
     ''' </summary>
     Private Sub UltraButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UltraButton2.Click
         'Get and create invoice from mobile device
         Dim isOK As Boolean = True
+        If blnIsWorking Then Exit Sub
+        blnIsWorking = True
         Cursor.Current = Cursors.WaitCursor
         Application.DoEvents()
         Try
@@ -172,6 +175,7 @@ Public Class frmMainMenu
         Catch ex As Exception
             WriteToLogFile("GetAndCreateInvoice", ex.Message)
         Finally
+            blnIsWorking = False
             Cursor.Current = Cursors.Default
             Application.DoEvents()
         End Try
@@ -203,8 +207,8 @@ Public Class frmMainMenu
 
     ''' <summary>
     ''' Runs every second to refresh the status label. The timer is switched off during the body so
-    ''' a slow RAPI call or the message box cannot stack up ticks; it is switched back on only after
-    ''' a run that throws nothing.
+    ''' a slow RAPI call or the message box cannot stack up ticks; it is switched back on at the end,
+    ''' after the message box when the run throws.
     ''' </summary>
     Private Sub checkSyncTimer_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles checkSyncTimer.Tick
         Try
@@ -230,6 +234,7 @@ Public Class frmMainMenu
             If x_exception.Message.Trim.Length > 0 Then
                 MsgBox(x_exception.ToString)
             End If
+            checkSyncTimer.Enabled = True
         End Try
     End Sub
 
@@ -429,6 +434,7 @@ Public Class frmMainMenu
     Private Sub LogsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LogsToolStripMenuItem.Click
         Dim frmxLog As New frmLog
         frmxLog.ShowDialog()
+        frmxLog.Dispose()
     End Sub
 
     Private Sub SyncToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SyncToolStripMenuItem.Click

@@ -14,8 +14,8 @@ Public Class frmResult
         Dim y As Integer
         ' This sets the form 340 px from the right and 139 px from the bottom of the primary
         ' screen's working area, which leaves out the taskbar.
-        x = Screen.PrimaryScreen.WorkingArea.Width - 340
-        y = Screen.PrimaryScreen.WorkingArea.Height - 139
+        x = Screen.PrimaryScreen.WorkingArea.Right - 340
+        y = Screen.PrimaryScreen.WorkingArea.Bottom - 139
         Me.Location = New Point(x, y)
         lblResult.Text = m_strResult
     End Sub
@@ -23,5 +23,6 @@ Public Class frmResult
     Private Sub btnLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnLog.Click
         Dim objLog As New frmLog
         objLog.ShowDialog()
+        objLog.Dispose()
     End Sub
 End Class

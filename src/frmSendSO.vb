@@ -175,7 +175,9 @@ Public Class frmSendSO
             lblProgressStatus.Visible = False
 
             If (ValidateForm()) Then
-                PopulateSalesOrderDG(dtpkStartDate.Value, dtpkEndDate.Value, chkEnableFilter.Checked)
+                If Not PopulateSalesOrderDG(dtpkStartDate.Value, dtpkEndDate.Value, chkEnableFilter.Checked) Then
+                    MessageBox.Show("Error Getting S.O from QuickBook! Please check the Logs.", "Error")
+                End If
             End If
 
             'Reset Cursor
@@ -231,7 +233,7 @@ Public Class frmSendSO
         dgQuickBookSO.DisplayLayout.Bands(0).Columns("SalesOrderSubTotal").CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
         dgQuickBookSO.DisplayLayout.Bands(0).Columns("SalesOrderTotalAmount").Header.Caption = "Total Amount"
         dgQuickBookSO.DisplayLayout.Bands(0).Columns("SalesOrderTotalAmount").Width = 150
-        dgQuickBookSO.DisplayLayout.Bands(0).Columns("SalesOrderTotalAmount").Layout.Appearance.TextHAlign = Infragistics.Win.HAlign.Right
+        dgQuickBookSO.DisplayLayout.Bands(0).Columns("SalesOrderTotalAmount").CellAppearance.TextHAlign = Infragistics.Win.HAlign.Right
     End Sub
 
     Private Sub dgQuickBookSODetails_InitializeLayout(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs) Handles dgQuickBookSODetails.InitializeLayout
@@ -275,10 +277,13 @@ Public Class frmSendSO
                 If MsgBox("Did you synchronize Sales Orders from Mobile Device and Create Invoices?" & vbCrLf & vbCrLf & _
                             "If Not, select 'No'/'Cancel', then Get Sales Orders from Mobile Device first!" & vbCrLf & vbCrLf & _
                             "This action will replace all Data on Mobile Device with QuickBook Data!", MsgBoxStyle.YesNoCancel, "Send S.O to Device") = MsgBoxResult.Yes Then
-                    SynchToMobileDeviceData()
+                    If Not SynchToMobileDeviceData() Then
+                        MessageBox.Show("Error Sending S.O to Device! Please check the Logs.", "Error")
+                    End If
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show("Error Sending S.O to Device: " & ex.Message, "Error")
         Finally
             ' Reset Cursor
             System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
@@ -406,6 +411,7 @@ Public Class frmSendSO
             ' This flag keeps progressBarTimer ticking. It is cleared on success and in the Catch,
             ' so the bar cannot run forever after an error.
             m_blnIsWorking = True
+            progressBarTimer.Enabled = True
 
             ' Order lines are sent only if the orders themselves were sent.
             If Not (clsDatabaseFunctions.SynchToMobileSalesOrder) Then
@@ -419,6 +425,7 @@ Public Class frmSendSO
             End If
 
             m_blnIsWorking = False
+            progressBarTimer.Enabled = False
 
             UltraProgressBar1.Value = 100
             lblProgressStatus.Text = "Done"
@@ -426,6 +433,8 @@ Public Class frmSendSO
 
         Catch ex As Exception
             m_blnIsWorking = False
+            progressBarTimer.Enabled = False
+            blnResult = False
             clsUtility.WriteToLogFile("SynchToMobileDeviceData", ex.Message)
         End Try
         Return blnResult
@@ -485,7 +494,7 @@ Public Class frmSendSO
             If (ex.Message.Trim.Length > 0) Then
                 MsgBox(ex.ToString)
             End If
-
+            checkSyncTimer.Enabled = True
         End Try
     End Sub
 

@@ -11,6 +11,8 @@ Module mdlEncryption
     ' TRIPLEDES needs a 16 digit key and an eight digit IV
     Private mCSPKey() As Byte = ByteConverter.GetBytes("B0f3c7N9")
     Private mCSPIV() As Byte = ByteConverter.GetBytes("vp1WQb5x")
+    ' One RSA key pair for the whole run, so RSADecrypt can read what RSAEncrypt wrote
+    Private mRSACSP As New RSACryptoServiceProvider
  
     Public Function DESEncryptString(ByVal strData As String) As String
 
@@ -137,25 +139,25 @@ Module mdlEncryption
             Dim inBuff() As Byte = myASCIIEncoder.GetBytes(strData)
             Dim enBuff() As Byte
 
-            Dim cspProvider As New RSACryptoServiceProvider
+            Dim cspProvider As RSACryptoServiceProvider = mRSACSP
             enBuff = cspProvider.Encrypt(inBuff, False)
 
-            RSAEncrypt = myASCIIEncoder.GetString(enBuff)
+            RSAEncrypt = Convert.ToBase64String(enBuff)
         Catch ex As Exception
 
         End Try
 
-        Return strData
+        Return RSAEncrypt
     End Function
 
     Public Function RSADecrypt(ByVal strData As String) As String
         Try
 
             Dim myASCIIEncoder As New ASCIIEncoding
-            Dim inBuff() As Byte = myASCIIEncoder.GetBytes(strData)
+            Dim inBuff() As Byte = Convert.FromBase64String(strData)
             Dim enBuff() As Byte
 
-            Dim cspProvider As New RSACryptoServiceProvider
+            Dim cspProvider As RSACryptoServiceProvider = mRSACSP
             enBuff = cspProvider.Decrypt(inBuff, False)
 
             RSADecrypt = myASCIIEncoder.GetString(enBuff)
@@ -163,7 +165,7 @@ Module mdlEncryption
 
         End Try
 
-        Return strData
+        Return RSADecrypt
     End Function
 
 End Module

@@ -26,6 +26,9 @@ Module mdlPrimeworksInterface
 
         Catch ex As Exception
             MsgBox("openSqlCeConnection() : " & ex.Message)
+            ' A connection that did not open is released, not handed on.
+            If objsqlCeConn IsNot Nothing Then objsqlCeConn.Dispose()
+            objsqlCeConn = Nothing
         End Try
         Return objsqlCeConn
     End Function 'openSqlCeConnection
@@ -110,6 +113,8 @@ Module mdlPrimeworksInterface
         Catch ex As Exception
             blnResult = False
             MsgBox("executeNonQuery() : " & ex.Message)
+        Finally
+            If comRead IsNot Nothing Then comRead.Dispose()
         End Try
         Return blnResult
 

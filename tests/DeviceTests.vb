@@ -35,6 +35,30 @@ Public Class DeviceTests
     End Sub
 
     <Fact>
+    Public Sub SendButtonTellsWhenTheDeviceCannotTakeTheOrders()
+        TestSupport.ResetAll()
+        mdlStartUp.x_rapi.Connect()
+        Dim shown As New List(Of String)
+        Dim answer As Action(Of Form) = Sub(f)
+                                            If f.Text = "Send S.O to Device" Then
+                                                f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Yes").PerformClick()
+                                            Else
+                                                shown.Add(f.Text)
+                                                f.Close()
+                                            End If
+                                        End Sub
+
+        Using form As New frmSendSO, answering As Timer = TestSupport.AnswerForms(answer)
+            form.Show()
+            Assert.True(form.GetSOFromQuickBook())
+            TestSupport.DeviceExecute("DROP TABLE SalesOrderDetail")
+            form.btnSendSOToDevice.PerformClick()
+        End Using
+
+        Assert.Equal("Error", shown.Last())
+    End Sub
+
+    <Fact>
     Public Sub GetFromDeviceStoresThePickedQuantitiesAndEmptiesTheDevice()
         TestSupport.ResetAll()
         SaveOrderOnServer("4001", {"Bolt", "Nut"})

@@ -47,6 +47,9 @@ Public Class PublicCallTests
         Assert.Equal(-1, clsUtility.ConvertToInteger("4.5"))
         Assert.Equal("it''s", clsUtility.ValidateTextForDatabase("it's"))
         Assert.Equal("Order 1001", mdlEncryption.DESDecryptString(mdlEncryption.DESEncryptString("Order 1001")))
+        Dim encrypted As String = mdlEncryption.RSAEncrypt("Order 1001")
+        Assert.NotEqual("Order 1001", encrypted)
+        Assert.Equal("Order 1001", mdlEncryption.RSADecrypt(encrypted))
     End Sub
 
 End Class

@@ -13,6 +13,13 @@ Public Class QuickBooksTests
     <Fact>
     Public Sub GetSalesOrdersListsTheOpenOrdersAndSavesThem()
         TestSupport.ResetAll()
+        ' Due and ship dates are optional on an order.
+        Dim company As Xml.XmlDocument = TestSupport.CompanyFile
+        For Each xpath As String In {"//SalesOrderRet[RefNumber='1001']/DueDate", "//SalesOrderRet[RefNumber='1002']/ShipDate"}
+            Dim node As Xml.XmlNode = company.SelectSingleNode(xpath)
+            node.ParentNode.RemoveChild(node)
+        Next
+        company.Save(mdlStartUp.gStrQBFile)
 
         Using form As New frmSendSO
             Assert.True(form.GetSOFromQuickBook())
@@ -55,6 +62,40 @@ Public Class QuickBooksTests
         End Using
 
         Assert.Equal(0, TestSupport.ServerTable("SELECT * FROM SalesOrder").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub GetButtonTellsWhenTheOrdersCannotBeSaved()
+        TestSupport.ResetAll()
+        Dim before As String = mdlStartUp.gConnectionString
+        Dim shown As New List(Of String)
+        Try
+            ' master holds none of the program's tables.
+            mdlStartUp.gConnectionString = before.Replace("Initial Catalog=OrderPicking", "Initial Catalog=master")
+            Using form As New frmSendSO, answer As Timer = TestSupport.AnswerForms(Sub(f) If f.Text = "Error" Then shown.Add(f.Text) : f.Close())
+                form.Show()
+                form.btnGetSOFromQuickBook.PerformClick()
+            End Using
+        Finally
+            mdlStartUp.gConnectionString = before
+        End Try
+        Assert.Equal({"Error"}, shown)
+    End Sub
+
+    <Fact>
+    Public Sub CreateInvoiceKeepsTheOrdersWhenTheCompanyFileCannotBeOpened()
+        TestSupport.ResetAll()
+        Using form As New frmSendSO
+            Assert.True(form.GetSOFromQuickBook())
+        End Using
+        Assert.True(clsDatabaseFunctions.UpdatedSalesOrderDetail("1002", "Hinge", "6"))
+        mdlStartUp.gStrQBFile &= ".missing"
+
+        Using answer As Timer = TestSupport.AnswerForms(Sub(f) f.Close())
+            Assert.False(New clsQuicken().CreateInvoice())
+        End Using
+
+        Assert.Equal(4, TestSupport.ServerTable("SELECT * FROM SalesOrder").Rows.Count)
     End Sub
 
     <Fact>

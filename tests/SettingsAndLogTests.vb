@@ -85,6 +85,34 @@ Public Class SettingsAndLogTests
     End Sub
 
     <Fact>
+    Public Sub DatabaseSettingsReadsTheSavedConnectionAndListsTheChosenServersDatabases()
+        Dim before As String = mdlStartUp.gConnectionString
+        Try
+            ' A password holding "=" comes back whole.
+            mdlStartUp.gConnectionString = before.Replace("Password=OrderPicking1", "Password=Order=Picking1")
+            Using form As New frmDatabaseConnection
+                form.Show()
+                Assert.Equal("Order=Picking1", form.txtPassword.Text)
+
+                ' Choosing another server lists that server's databases alone.
+                form.cmbServerNames.Items.AddRange({"localhost,14330", "127.0.0.1,14330"})
+                form.cmbServerNames.SelectedIndex = form.cmbServerNames.Items.Count - 2
+                form.cmbServerNames.SelectedIndex = form.cmbServerNames.Items.Count - 1
+                Assert.Equal({"OrderPicking"}, form.cmbDatabaseNames.Items.Cast(Of Object).Select(Function(i) i.ToString))
+            End Using
+
+            ' A saved string without a login still lists the servers.
+            mdlStartUp.gConnectionString = "Data Source=localhost,14330;Initial Catalog=OrderPicking;Integrated Security=True"
+            Using form As New frmDatabaseConnection
+                form.Show()
+                Assert.NotEmpty(form.cmbServerNames.Items)
+            End Using
+        Finally
+            mdlStartUp.gConnectionString = before
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GridNavigationShowsThePositionAndDisablesButtonsAtTheEnds()
         Dim data As New DataSet
         data.Tables.Add("SalesOrder").Columns.Add("SalesOrderNo")
@@ -113,6 +141,11 @@ Public Class SettingsAndLogTests
 
             navigation.btnGridPrevious.PerformClick()
             Assert.Equal("2 of 3", navigation.txtGridLocation.Text)
+
+            ' A bar made with its grid shows the position at once.
+            Using made As New ucGridNavigation(grid)
+                Assert.Equal("2 of 3", made.txtGridLocation.Text)
+            End Using
         End Using
     End Sub
 

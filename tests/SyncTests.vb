@@ -27,6 +27,30 @@ Public Class SyncTests
     End Sub
 
     <Fact>
+    Public Sub GetFromDeviceWaitsForASyncThatRuns()
+        TestSupport.ResetAll()
+        Using form As New frmSendSO
+            Assert.True(form.GetSOFromQuickBook())
+            Assert.True(form.SynchToMobileDeviceData())
+        End Using
+        TestSupport.DeviceExecute("UPDATE SalesOrderDetail SET ItemActualQty = @p0 WHERE SalesOrderNo = @p1 AND ItemCode = @p2", "6", "1002", "Hinge")
+
+        mdlStartUp.blnIsDeviceConnected = True
+        mdlStartUp.blnIsWorking = True
+        Try
+            Using menu As New frmMainMenu
+                menu.Show()
+                menu.UltraButton2.PerformClick()
+            End Using
+        Finally
+            mdlStartUp.blnIsWorking = False
+        End Try
+
+        Assert.Equal(11, TestSupport.DeviceTable("SELECT * FROM SalesOrderDetail").Rows.Count)
+        Assert.Equal(0, TestSupport.ServerTable("SELECT * FROM SalesOrderDetailTransaction").Rows.Count)
+    End Sub
+
+    <Fact>
     Public Sub GetFromDeviceWithNoDeviceAsksForTheDevice()
         TestSupport.ResetAll()
         Directory.Delete(Environment.GetEnvironmentVariable("OPM_DEVICE"), True)

@@ -89,7 +89,7 @@ Namespace Infragistics.Win.UltraWinGrid
             For Each dc As DataColumn In table.Columns
                 Dim gc As New DataGridViewTextBoxColumn With {.Name = dc.ColumnName, .HeaderText = dc.Caption, .SortMode = DataGridViewColumnSortMode.NotSortable}
                 View.Columns.Add(gc)
-                columns.Add(New UltraGridColumn(dc.ColumnName, gc, DisplayLayout))
+                columns.Add(New UltraGridColumn(dc.ColumnName, gc))
             Next
             For Each rv As DataRowView In table.DefaultView
                 Rows.Add(New UltraGridRow(Rows.Count, rv.Row))
@@ -227,13 +227,11 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend ReadOnly Key As String
         Public ReadOnly Property Header As ColumnHeader
-        Public ReadOnly Property Layout As UltraGridLayout
         Public ReadOnly Property CellAppearance As New Appearance
 
-        Friend Sub New(ByVal key As String, ByVal gridColumn As DataGridViewColumn, ByVal layout As UltraGridLayout)
+        Friend Sub New(ByVal key As String, ByVal gridColumn As DataGridViewColumn)
             Me.Key = key
             Me.GridColumn = gridColumn
-            Me.Layout = layout
             Header = New ColumnHeader(gridColumn)
         End Sub
 

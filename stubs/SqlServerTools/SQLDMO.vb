@@ -25,6 +25,10 @@ Namespace SQLDMO
                 End Using
             End Using
         End Sub
+
+        ' Connect reads the list over a connection of its own and closes it, so nothing is left open.
+        Public Sub DisConnect()
+        End Sub
     End Class
 
     Public Class Database

@@ -2,14 +2,21 @@ Imports OrderPickingManager
 
 Public Class SyncTests
 
-    <Fact>
-    Public Sub TraySyncInvoicesThePickedOrdersAndSendsTheOpenOnesToTheDevice()
+    ''' <summary>
+    ''' The open orders on the device, with order 1002's Hinge picked there.
+    ''' </summary>
+    Private Sub SendTheOrdersAndPickTheHinge()
         TestSupport.ResetAll()
         Using form As New frmSendSO
             Assert.True(form.GetSOFromQuickBook())
             Assert.True(form.SynchToMobileDeviceData())
         End Using
         TestSupport.DeviceExecute("UPDATE SalesOrderDetail SET ItemActualQty = @p0 WHERE SalesOrderNo = @p1 AND ItemCode = @p2", "6", "1002", "Hinge")
+    End Sub
+
+    <Fact>
+    Public Sub TraySyncInvoicesThePickedOrdersAndSendsTheOpenOnesToTheDevice()
+        SendTheOrdersAndPickTheHinge()
 
         mdlStartUp.blnIsDeviceConnected = True
         Using menu As New frmMainMenu
@@ -28,12 +35,7 @@ Public Class SyncTests
 
     <Fact>
     Public Sub GetFromDeviceWaitsForASyncThatRuns()
-        TestSupport.ResetAll()
-        Using form As New frmSendSO
-            Assert.True(form.GetSOFromQuickBook())
-            Assert.True(form.SynchToMobileDeviceData())
-        End Using
-        TestSupport.DeviceExecute("UPDATE SalesOrderDetail SET ItemActualQty = @p0 WHERE SalesOrderNo = @p1 AND ItemCode = @p2", "6", "1002", "Hinge")
+        SendTheOrdersAndPickTheHinge()
 
         mdlStartUp.blnIsDeviceConnected = True
         mdlStartUp.blnIsWorking = True

@@ -1319,9 +1319,6 @@ Public Class clsQuicken
             If ex.Message.Trim.Length > 0 Then
                 MsgBox(ex.Message)
             End If
-            If strResponse.Trim.Length > 0 Then
-                MsgBox(strResponse)
-            End If
             Throw
         Finally
             ''Close the qbXMLRP connection with QuickBooks

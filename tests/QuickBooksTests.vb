@@ -10,6 +10,17 @@ Public Class QuickBooksTests
         Return TestSupport.CompanyFile.SelectSingleNode("//SalesOrderLineRet[TxnLineID='" & lineID & "']/Invoiced").InnerText
     End Function
 
+    ''' <summary>
+    ''' The open orders saved on the server, with order 1002's Hinge picked.
+    ''' </summary>
+    Private Sub SaveTheOrdersAndPickTheHinge()
+        TestSupport.ResetAll()
+        Using form As New frmSendSO
+            Assert.True(form.GetSOFromQuickBook())
+        End Using
+        Assert.True(clsDatabaseFunctions.UpdatedSalesOrderDetail("1002", "Hinge", "6"))
+    End Sub
+
     <Fact>
     Public Sub GetSalesOrdersListsTheOpenOrdersAndSavesThem()
         TestSupport.ResetAll()
@@ -84,11 +95,7 @@ Public Class QuickBooksTests
 
     <Fact>
     Public Sub CreateInvoiceKeepsTheOrdersWhenTheCompanyFileCannotBeOpened()
-        TestSupport.ResetAll()
-        Using form As New frmSendSO
-            Assert.True(form.GetSOFromQuickBook())
-        End Using
-        Assert.True(clsDatabaseFunctions.UpdatedSalesOrderDetail("1002", "Hinge", "6"))
+        SaveTheOrdersAndPickTheHinge()
         mdlStartUp.gStrQBFile &= ".missing"
 
         Using answer As Timer = TestSupport.AnswerForms(Sub(f) f.Close())
@@ -100,11 +107,7 @@ Public Class QuickBooksTests
 
     <Fact>
     Public Sub CreateInvoiceInvoicesOnlyThePickedLines()
-        TestSupport.ResetAll()
-        Using form As New frmSendSO
-            Assert.True(form.GetSOFromQuickBook())
-        End Using
-        Assert.True(clsDatabaseFunctions.UpdatedSalesOrderDetail("1002", "Hinge", "6"))
+        SaveTheOrdersAndPickTheHinge()
         Assert.True(clsDatabaseFunctions.UpdatedSalesOrderDetail("1002", "Bolt", "5"))
 
         Assert.True(New clsQuicken().CreateInvoice())

@@ -25,11 +25,11 @@ Partial Class frmDatabaseConnection
         Dim Appearance1 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmDatabaseConnection))
         Me.UltraPanel1 = New Infragistics.Win.Misc.UltraPanel
-        Me.txtRefresh = New Infragistics.Win.Misc.UltraButton
-        Me.txtExit = New Infragistics.Win.Misc.UltraButton
-        Me.txtSave = New Infragistics.Win.Misc.UltraButton
-        Me.txtTest = New Infragistics.Win.Misc.UltraButton
-        Me.txtBrowse = New Infragistics.Win.Misc.UltraButton
+        Me.btnRefresh = New Infragistics.Win.Misc.UltraButton
+        Me.btnExitProgram = New Infragistics.Win.Misc.UltraButton
+        Me.btnSave = New Infragistics.Win.Misc.UltraButton
+        Me.btnTestConnection = New Infragistics.Win.Misc.UltraButton
+        Me.btnBrowse = New Infragistics.Win.Misc.UltraButton
         Me.LogoPictureBox = New System.Windows.Forms.PictureBox
         Me.chkShowText = New System.Windows.Forms.CheckBox
         Me.txtPassword = New System.Windows.Forms.TextBox
@@ -54,11 +54,11 @@ Partial Class frmDatabaseConnection
         '
         'UltraPanel1.ClientArea
         '
-        Me.UltraPanel1.ClientArea.Controls.Add(Me.txtRefresh)
-        Me.UltraPanel1.ClientArea.Controls.Add(Me.txtExit)
-        Me.UltraPanel1.ClientArea.Controls.Add(Me.txtSave)
-        Me.UltraPanel1.ClientArea.Controls.Add(Me.txtTest)
-        Me.UltraPanel1.ClientArea.Controls.Add(Me.txtBrowse)
+        Me.UltraPanel1.ClientArea.Controls.Add(Me.btnRefresh)
+        Me.UltraPanel1.ClientArea.Controls.Add(Me.btnExitProgram)
+        Me.UltraPanel1.ClientArea.Controls.Add(Me.btnSave)
+        Me.UltraPanel1.ClientArea.Controls.Add(Me.btnTestConnection)
+        Me.UltraPanel1.ClientArea.Controls.Add(Me.btnBrowse)
         Me.UltraPanel1.ClientArea.Controls.Add(Me.LogoPictureBox)
         Me.UltraPanel1.ClientArea.Controls.Add(Me.chkShowText)
         Me.UltraPanel1.ClientArea.Controls.Add(Me.txtPassword)
@@ -75,46 +75,46 @@ Partial Class frmDatabaseConnection
         Me.UltraPanel1.Size = New System.Drawing.Size(483, 314)
         Me.UltraPanel1.TabIndex = 0
         '
-        'txtRefresh
+        'btnRefresh
         '
-        Me.txtRefresh.Location = New System.Drawing.Point(419, 132)
-        Me.txtRefresh.Name = "txtRefresh"
-        Me.txtRefresh.Size = New System.Drawing.Size(61, 21)
-        Me.txtRefresh.TabIndex = 2
-        Me.txtRefresh.Text = "Refresh"
+        Me.btnRefresh.Location = New System.Drawing.Point(419, 132)
+        Me.btnRefresh.Name = "btnRefresh"
+        Me.btnRefresh.Size = New System.Drawing.Size(61, 21)
+        Me.btnRefresh.TabIndex = 2
+        Me.btnRefresh.Text = "Refresh"
         '
-        'txtExit
+        'btnExitProgram
         '
-        Me.txtExit.Location = New System.Drawing.Point(367, 277)
-        Me.txtExit.Name = "txtExit"
-        Me.txtExit.Size = New System.Drawing.Size(97, 28)
-        Me.txtExit.TabIndex = 9
-        Me.txtExit.Text = "Exit"
+        Me.btnExitProgram.Location = New System.Drawing.Point(367, 277)
+        Me.btnExitProgram.Name = "btnExitProgram"
+        Me.btnExitProgram.Size = New System.Drawing.Size(97, 28)
+        Me.btnExitProgram.TabIndex = 9
+        Me.btnExitProgram.Text = "Exit"
         '
-        'txtSave
+        'btnSave
         '
-        Me.txtSave.Location = New System.Drawing.Point(264, 277)
-        Me.txtSave.Name = "txtSave"
-        Me.txtSave.Size = New System.Drawing.Size(97, 28)
-        Me.txtSave.TabIndex = 8
-        Me.txtSave.Text = "Save/Exit"
+        Me.btnSave.Location = New System.Drawing.Point(264, 277)
+        Me.btnSave.Name = "btnSave"
+        Me.btnSave.Size = New System.Drawing.Size(97, 28)
+        Me.btnSave.TabIndex = 8
+        Me.btnSave.Text = "Save/Exit"
         '
-        'txtTest
+        'btnTestConnection
         '
-        Me.txtTest.Location = New System.Drawing.Point(161, 277)
-        Me.txtTest.Name = "txtTest"
-        Me.txtTest.Size = New System.Drawing.Size(97, 28)
-        Me.txtTest.TabIndex = 7
-        Me.txtTest.Text = "Test"
+        Me.btnTestConnection.Location = New System.Drawing.Point(161, 277)
+        Me.btnTestConnection.Name = "btnTestConnection"
+        Me.btnTestConnection.Size = New System.Drawing.Size(97, 28)
+        Me.btnTestConnection.TabIndex = 7
+        Me.btnTestConnection.Text = "Test"
         '
-        'txtBrowse
+        'btnBrowse
         '
-        Me.txtBrowse.Location = New System.Drawing.Point(8, 277)
-        Me.txtBrowse.Name = "txtBrowse"
-        Me.txtBrowse.Size = New System.Drawing.Size(97, 28)
-        Me.txtBrowse.TabIndex = 61
-        Me.txtBrowse.Text = "Browse"
-        Me.txtBrowse.Visible = False
+        Me.btnBrowse.Location = New System.Drawing.Point(8, 277)
+        Me.btnBrowse.Name = "btnBrowse"
+        Me.btnBrowse.Size = New System.Drawing.Size(97, 28)
+        Me.btnBrowse.TabIndex = 61
+        Me.btnBrowse.Text = "Browse"
+        Me.btnBrowse.Visible = False
         '
         'LogoPictureBox
         '
@@ -219,7 +219,7 @@ Partial Class frmDatabaseConnection
         '
         'frmDatabaseConnection
         '
-        Me.AcceptButton = Me.txtTest
+        Me.AcceptButton = Me.btnTestConnection
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(483, 314)
@@ -249,9 +249,9 @@ Partial Class frmDatabaseConnection
     Friend WithEvents cmbDatabaseNames As System.Windows.Forms.ComboBox
     Friend WithEvents Label1 As System.Windows.Forms.Label
     Friend WithEvents cmbServerNames As System.Windows.Forms.ComboBox
-    Friend WithEvents txtRefresh As Infragistics.Win.Misc.UltraButton
-    Friend WithEvents txtExit As Infragistics.Win.Misc.UltraButton
-    Friend WithEvents txtSave As Infragistics.Win.Misc.UltraButton
-    Friend WithEvents txtTest As Infragistics.Win.Misc.UltraButton
-    Friend WithEvents txtBrowse As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnRefresh As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnExitProgram As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnSave As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnTestConnection As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnBrowse As Infragistics.Win.Misc.UltraButton
 End Class

@@ -116,7 +116,7 @@ Public Class frmDatabaseConnection
         End Try
     End Sub
 
-    Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSave.Click
+    Private Sub btnSave_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim SqlconString As String
         Dim initialCatalogVal As String
         Dim PasswordVal As String
@@ -170,7 +170,7 @@ Public Class frmDatabaseConnection
         End Try
     End Sub
 
-    Private Sub chkShowText_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkShowText.Click
+    Private Sub chkShowText_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkShowText.Click
         If chkShowText.Checked Then
             txtPassword.PasswordChar = ""
         Else
@@ -178,7 +178,7 @@ Public Class frmDatabaseConnection
         End If
     End Sub
 
-    Private Sub btnBrowse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtBrowse.Click
+    Private Sub btnBrowse_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnBrowse.Click
         Dim pConfig As String()
         Dim sConfigString As String
         Try
@@ -204,7 +204,7 @@ Public Class frmDatabaseConnection
         End Try
     End Sub
 
-    Private Sub btnExitProgram_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtExit.Click
+    Private Sub btnExitProgram_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnExitProgram.Click
         ' No closes the dialog without saving.
         Me.DialogResult = DialogResult.No
     End Sub
@@ -243,7 +243,7 @@ Public Class frmDatabaseConnection
 
     End Function
 
-    Private Sub btnTestConnection_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtTest.Click
+    Private Sub btnTestConnection_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnTestConnection.Click
 
         Dim SqlCon As New SqlClient.SqlConnection
         Dim SqlconString As String
@@ -297,7 +297,7 @@ Public Class frmDatabaseConnection
 
     End Sub
 
-    Private Sub btnRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRefresh.Click
+    Private Sub btnRefresh_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRefresh.Click
         Try
             Cursor.Current = Cursors.WaitCursor
             ' The list is emptied first, so each click lists every server once.

@@ -27,7 +27,7 @@ Partial Class frmMainMenu
         Dim Appearance2 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmMainMenu))
         Me.btnSend = New Infragistics.Win.Misc.UltraButton
-        Me.UltraButton2 = New Infragistics.Win.Misc.UltraButton
+        Me.btnGetAndCreateInvoice = New Infragistics.Win.Misc.UltraButton
         Me.UltraPanel1 = New Infragistics.Win.Misc.UltraPanel
         Me.lblDeviceStatus = New Infragistics.Win.Misc.UltraLabel
         Me.btnExit = New Infragistics.Win.Misc.UltraButton
@@ -45,7 +45,7 @@ Partial Class frmMainMenu
         Me.OpenToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.SyncToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator
-        Me.ToolStripMenuItem1 = New System.Windows.Forms.ToolStripMenuItem
+        Me.TrayExitToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem
         Me.Timer2 = New System.Windows.Forms.Timer(Me.components)
         Me.UltraPanel1.ClientArea.SuspendLayout()
         Me.UltraPanel1.SuspendLayout()
@@ -62,14 +62,14 @@ Partial Class frmMainMenu
         Me.btnSend.TabIndex = 0
         Me.btnSend.Text = "1. Send Sales Orders To Device"
         '
-        'UltraButton2
+        'btnGetAndCreateInvoice
         '
-        Me.UltraButton2.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.UltraButton2.Location = New System.Drawing.Point(53, 102)
-        Me.UltraButton2.Name = "UltraButton2"
-        Me.UltraButton2.Size = New System.Drawing.Size(400, 56)
-        Me.UltraButton2.TabIndex = 1
-        Me.UltraButton2.Text = "2. Get Sales Orders And Create Invoices From Device"
+        Me.btnGetAndCreateInvoice.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.75!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.btnGetAndCreateInvoice.Location = New System.Drawing.Point(53, 102)
+        Me.btnGetAndCreateInvoice.Name = "btnGetAndCreateInvoice"
+        Me.btnGetAndCreateInvoice.Size = New System.Drawing.Size(400, 56)
+        Me.btnGetAndCreateInvoice.TabIndex = 1
+        Me.btnGetAndCreateInvoice.Text = "2. Get Sales Orders And Create Invoices From Device"
         '
         'UltraPanel1
         '
@@ -83,7 +83,7 @@ Partial Class frmMainMenu
         Me.UltraPanel1.ClientArea.Controls.Add(Me.lblDeviceStatus)
         Me.UltraPanel1.ClientArea.Controls.Add(Me.btnExit)
         Me.UltraPanel1.ClientArea.Controls.Add(Me.btnSend)
-        Me.UltraPanel1.ClientArea.Controls.Add(Me.UltraButton2)
+        Me.UltraPanel1.ClientArea.Controls.Add(Me.btnGetAndCreateInvoice)
         Me.UltraPanel1.ClientArea.Controls.Add(Me.MenuStrip1)
         Me.UltraPanel1.Dock = System.Windows.Forms.DockStyle.Fill
         Me.UltraPanel1.Location = New System.Drawing.Point(0, 0)
@@ -180,7 +180,7 @@ Partial Class frmMainMenu
         '
         'ContextMenuStrip1
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OpenToolStripMenuItem, Me.SyncToolStripMenuItem, Me.ToolStripSeparator2, Me.ToolStripMenuItem1})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.OpenToolStripMenuItem, Me.SyncToolStripMenuItem, Me.ToolStripSeparator2, Me.TrayExitToolStripMenuItem})
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         Me.ContextMenuStrip1.Size = New System.Drawing.Size(153, 98)
         '
@@ -201,11 +201,11 @@ Partial Class frmMainMenu
         Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
         Me.ToolStripSeparator2.Size = New System.Drawing.Size(100, 6)
         '
-        'ToolStripMenuItem1
+        'TrayExitToolStripMenuItem
         '
-        Me.ToolStripMenuItem1.Name = "ToolStripMenuItem1"
-        Me.ToolStripMenuItem1.Size = New System.Drawing.Size(152, 22)
-        Me.ToolStripMenuItem1.Text = "Exit"
+        Me.TrayExitToolStripMenuItem.Name = "TrayExitToolStripMenuItem"
+        Me.TrayExitToolStripMenuItem.Size = New System.Drawing.Size(152, 22)
+        Me.TrayExitToolStripMenuItem.Text = "Exit"
         '
         'Timer2
         '
@@ -236,7 +236,7 @@ Partial Class frmMainMenu
 
     End Sub
     Friend WithEvents btnSend As Infragistics.Win.Misc.UltraButton
-    Friend WithEvents UltraButton2 As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnGetAndCreateInvoice As Infragistics.Win.Misc.UltraButton
     Friend WithEvents UltraPanel1 As Infragistics.Win.Misc.UltraPanel
     Friend WithEvents btnExit As Infragistics.Win.Misc.UltraButton
     Friend WithEvents checkSyncTimer As System.Windows.Forms.Timer
@@ -252,7 +252,7 @@ Partial Class frmMainMenu
     Friend WithEvents OpenToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents SyncToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator2 As System.Windows.Forms.ToolStripSeparator
-    Friend WithEvents ToolStripMenuItem1 As System.Windows.Forms.ToolStripMenuItem
+    Friend WithEvents TrayExitToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents Timer2 As System.Windows.Forms.Timer
     Friend WithEvents LogsToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ToolStripSeparator3 As System.Windows.Forms.ToolStripSeparator

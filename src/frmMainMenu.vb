@@ -30,7 +30,7 @@ Public Class frmMainMenu
 
     End Sub
 
-    Private Sub m_Activesync_Active() Handles x_Activesync.Active
+    Private Sub x_Activesync_Active() Handles x_Activesync.Active
         blnIsDeviceConnected = True
     End Sub
 
@@ -131,7 +131,7 @@ Public Class frmMainMenu
     ''' resets the tray text when it finishes. Like the tray Sync item, it does nothing while a sync
     ''' runs, and blnIsWorking keeps Timer2 from starting one while it runs.
     ''' </summary>
-    Private Sub UltraButton2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UltraButton2.Click
+    Private Sub btnGetAndCreateInvoice_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnGetAndCreateInvoice.Click
         'Get and create invoice from mobile device
         Dim isOK As Boolean = True
         If blnIsWorking Then Exit Sub
@@ -453,7 +453,7 @@ Public Class frmMainMenu
     ''' The main menu is closed first: under Mono, Application.Exit closes only the forms in
     ''' Application.OpenForms, and that leaves out this form while it sits in the tray.
     ''' </summary>
-    Private Sub ToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripMenuItem1.Click
+    Private Sub TrayExitToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrayExitToolStripMenuItem.Click
         Me.Close()
         Application.Exit()
     End Sub

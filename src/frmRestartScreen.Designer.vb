@@ -25,8 +25,8 @@ Partial Class frmRestartScreen
         Dim Appearance1 As Infragistics.Win.Appearance = New Infragistics.Win.Appearance
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(frmRestartScreen))
         Me.UltraPanel1 = New Infragistics.Win.Misc.UltraPanel
-        Me.txtCancel = New Infragistics.Win.Misc.UltraButton
-        Me.txtRestart = New Infragistics.Win.Misc.UltraButton
+        Me.btnCancel = New Infragistics.Win.Misc.UltraButton
+        Me.btnRestart = New Infragistics.Win.Misc.UltraButton
         Me.lblmsg = New System.Windows.Forms.Label
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar
         Me.UltraPanel1.ClientArea.SuspendLayout()
@@ -42,8 +42,8 @@ Partial Class frmRestartScreen
         '
         'UltraPanel1.ClientArea
         '
-        Me.UltraPanel1.ClientArea.Controls.Add(Me.txtCancel)
-        Me.UltraPanel1.ClientArea.Controls.Add(Me.txtRestart)
+        Me.UltraPanel1.ClientArea.Controls.Add(Me.btnCancel)
+        Me.UltraPanel1.ClientArea.Controls.Add(Me.btnRestart)
         Me.UltraPanel1.ClientArea.Controls.Add(Me.lblmsg)
         Me.UltraPanel1.ClientArea.Controls.Add(Me.ProgressBar1)
         Me.UltraPanel1.Dock = System.Windows.Forms.DockStyle.Fill
@@ -52,21 +52,21 @@ Partial Class frmRestartScreen
         Me.UltraPanel1.Size = New System.Drawing.Size(524, 104)
         Me.UltraPanel1.TabIndex = 0
         '
-        'txtCancel
+        'btnCancel
         '
-        Me.txtCancel.Location = New System.Drawing.Point(416, 62)
-        Me.txtCancel.Name = "txtCancel"
-        Me.txtCancel.Size = New System.Drawing.Size(96, 30)
-        Me.txtCancel.TabIndex = 9
-        Me.txtCancel.Text = "Cancel"
+        Me.btnCancel.Location = New System.Drawing.Point(416, 62)
+        Me.btnCancel.Name = "btnCancel"
+        Me.btnCancel.Size = New System.Drawing.Size(96, 30)
+        Me.btnCancel.TabIndex = 9
+        Me.btnCancel.Text = "Cancel"
         '
-        'txtRestart
+        'btnRestart
         '
-        Me.txtRestart.Location = New System.Drawing.Point(314, 62)
-        Me.txtRestart.Name = "txtRestart"
-        Me.txtRestart.Size = New System.Drawing.Size(96, 30)
-        Me.txtRestart.TabIndex = 8
-        Me.txtRestart.Text = "Restart"
+        Me.btnRestart.Location = New System.Drawing.Point(314, 62)
+        Me.btnRestart.Name = "btnRestart"
+        Me.btnRestart.Size = New System.Drawing.Size(96, 30)
+        Me.btnRestart.TabIndex = 8
+        Me.btnRestart.Text = "Restart"
         '
         'lblmsg
         '
@@ -89,7 +89,7 @@ Partial Class frmRestartScreen
         '
         'frmRestartScreen
         '
-        Me.AcceptButton = Me.txtRestart
+        Me.AcceptButton = Me.btnRestart
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.ClientSize = New System.Drawing.Size(524, 104)
@@ -110,6 +110,6 @@ Partial Class frmRestartScreen
     Friend WithEvents UltraPanel1 As Infragistics.Win.Misc.UltraPanel
     Friend WithEvents lblmsg As System.Windows.Forms.Label
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
-    Friend WithEvents txtRestart As Infragistics.Win.Misc.UltraButton
-    Friend WithEvents txtCancel As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnRestart As Infragistics.Win.Misc.UltraButton
+    Friend WithEvents btnCancel As Infragistics.Win.Misc.UltraButton
 End Class

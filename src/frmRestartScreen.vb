@@ -54,12 +54,12 @@ Public Class frmRestartScreen
 
     End Sub
 
-    Private Sub btnRestart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtRestart.Click
+    Private Sub btnRestart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnRestart.Click
         Application.Restart()
         Environment.Exit(0)
     End Sub
 
-    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtCancel.Click
+    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         ' trm is only created in Load, so it is checked before use.
         If trm IsNot Nothing Then
             trm.Enabled = False

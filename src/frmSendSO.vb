@@ -99,7 +99,7 @@ Public Class frmSendSO
 
 #Region "Form Method"
 
-    Private Sub frmMain_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmSendSO_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         InitFormLayout()
     End Sub
 

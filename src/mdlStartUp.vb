@@ -36,7 +36,7 @@ Module mdlStartUp
     Public blnIsNeededToSync As Boolean = True
     Public blnIsWorking As Boolean = False
 
-    Private Sub m_activesync_Active() Handles x_Activesync.Active
+    Private Sub x_Activesync_Active() Handles x_Activesync.Active
 
         Try
             x_rapi.Connect()
@@ -85,7 +85,7 @@ Module mdlStartUp
         End Try
 
         Try
-            KillProces()
+            KillProcess()
             If clsDatabaseFunctions.ConnectToDatabase(mdlStartUp.gConnectionString) Then
                 clsUtility.BackUpConfig(gApplicationFolderName)
 
@@ -107,7 +107,7 @@ Module mdlStartUp
 
     End Sub
 
-    Private Sub KillProces()
+    Private Sub KillProcess()
         Dim ProcessArray() As Process
         ProcessArray = System.Diagnostics.Process.GetProcessesByName(System.Diagnostics.Process.GetCurrentProcess.ProcessName)
 

@@ -52,7 +52,7 @@ Public Class SettingsAndLogTests
                 Assert.Equal("Program will restart in 9 seconds", form.lblmsg.Text)
             Finally
                 ' Cancel comes before the countdown's end, so no test restarts the runner.
-                form.txtCancel.PerformClick()
+                form.btnCancel.PerformClick()
             End Try
             Dim stopped As Integer = form.ProgressBar1.Value
             Threading.Thread.Sleep(300)
@@ -73,7 +73,7 @@ Public Class SettingsAndLogTests
                 form.cmbDatabaseNames.Text = "OrderPicking"
                 form.txtLogin.Text = "opm"
                 form.txtPassword.Text = "NewPassword"
-                form.txtSave.PerformClick()
+                form.btnSave.PerformClick()
 
                 Assert.Equal(DialogResult.Yes, form.DialogResult)
             End Using

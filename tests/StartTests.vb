@@ -37,7 +37,7 @@ Public Class StartTests
             ' The restart screen is cancelled, so its countdown never reaches the restart.
             Using TestSupport.AnswerForms(Sub(f)
                                               answered.Add(f.Text)
-                                              If TypeOf f Is frmRestartScreen Then CType(f, frmRestartScreen).txtCancel.PerformClick() Else f.Close()
+                                              If TypeOf f Is frmRestartScreen Then CType(f, frmRestartScreen).btnCancel.PerformClick() Else f.Close()
                                           End Sub)
                 mdlStartUp.Main()
             End Using

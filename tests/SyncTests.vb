@@ -42,7 +42,7 @@ Public Class SyncTests
         Try
             Using menu As New frmMainMenu
                 menu.Show()
-                menu.UltraButton2.PerformClick()
+                menu.btnGetAndCreateInvoice.PerformClick()
             End Using
         Finally
             mdlStartUp.blnIsWorking = False
@@ -59,7 +59,7 @@ Public Class SyncTests
 
         Using menu As New frmMainMenu
             menu.Show()
-            menu.UltraButton2.PerformClick()
+            menu.btnGetAndCreateInvoice.PerformClick()
 
             Assert.Equal("Device Disconnected! Please reconnect Devices!", menu.NotifyIcon1.Text)
         End Using

@@ -60,24 +60,24 @@ Public Class clsDatabaseFunctions
     ''' </summary>
     Public Shared Function ReturnDataset(ByVal strConnectionString As String, ByVal strQuery As String) As System.Data.DataSet
         Dim dbConnection As SqlConnection = Nothing
-        Dim dbCommand As Common.DataAdapter
+        Dim dbAdapter As Common.DataAdapter
 
         Dim objDataset As DataSet = Nothing
-        dbCommand = Nothing
+        dbAdapter = Nothing
 
         Try
             dbConnection = New SqlConnection(strConnectionString)
             objDataset = New DataSet
 
-            dbCommand = New SqlClient.SqlDataAdapter(strQuery, dbConnection)
-            dbCommand.Fill(objDataset)
+            dbAdapter = New SqlClient.SqlDataAdapter(strQuery, dbConnection)
+            dbAdapter.Fill(objDataset)
 
             Return objDataset
 
         Catch ex As SqlException
             Throw New Exception(ex.Message)
         Finally
-            If Not dbCommand Is Nothing Then dbCommand.Dispose()
+            If Not dbAdapter Is Nothing Then dbAdapter.Dispose()
             If Not dbConnection Is Nothing Then dbConnection.Close()
         End Try
     End Function
@@ -208,14 +208,14 @@ Public Class clsDatabaseFunctions
         Dim blnValue As Boolean = False
         Dim cn As SqlCeConnection = Nothing
         Dim strQuery As String = "Select SalesOrderID, DateStamp as TransactionDate, ItemNo as ItemBarcode, ItemQty as OrderedQty, ItemActualQty as ShipQty, SalesOrderNo, ItemDescription as ItemDesc, ItemInvoicedQty FROM SalesOrderDetail"
-        Dim strDataDetail As DataSet = Nothing
+        Dim dsDataDetail As DataSet = Nothing
 
         Dim result As Boolean = True
 
         Try
 
-            strDataDetail = ReturnDataset(gConnectionString, strQuery)
-            For Each dr As DataRow In strDataDetail.Tables(0).Rows
+            dsDataDetail = ReturnDataset(gConnectionString, strQuery)
+            For Each dr As DataRow In dsDataDetail.Tables(0).Rows
                 If IsSalesOrderTransactionDetailExisted(CStr(dr.Item("SalesOrderNo")), CStr(dr.Item("ItemBarcode"))) Then
                     If Not UpdatedSalesOrderTransactionDetail(CStr(dr.Item("TransactionDate")), CStr(dr.Item("ItemBarcode")), CStr(dr.Item("OrderedQty")), "5", CStr(dr.Item("SalesOrderNo")), CStr(dr.Item("ItemDesc")), CStr(dr.Item("ItemInvoicedQty"))) Then result = False : Exit For
                 Else
@@ -240,7 +240,7 @@ Public Class clsDatabaseFunctions
             MessageBox.Show("Error GenerateTestDataForGalvavel " & ex.Message)
             blnValue = False
         Finally
-            strDataDetail = Nothing
+            dsDataDetail = Nothing
             If Not cn Is Nothing Then cn.Dispose()
         End Try
 
@@ -264,7 +264,7 @@ Public Class clsDatabaseFunctions
 
         Dim strQuery As String = "Select SalesOrderDetailID as SalesOrderDetailTransactionID, SalesOrderID, DateStamp as TransactionDate, ItemCode as ItemBarcode, ItemQty as OrderedQty, ItemActualQty as ShipQty, SalesOrderNo, ItemDescription as ItemDesc, ItemInvoicedQty FROM SalesOrderDetail"
 
-        Dim strDataDetail As DataSet = Nothing
+        Dim dsDataDetail As DataSet = Nothing
 
         SynchFROMMobileSalesOrderDetail = True
         Try
@@ -272,10 +272,10 @@ Public Class clsDatabaseFunctions
 
             cn = openSqlCeConnection(strConnect)
 
-            strDataDetail = mdlPrimeworksInterface.returnDataset(cn, strQuery)
+            dsDataDetail = mdlPrimeworksInterface.returnDataset(cn, strQuery)
 
 
-            For Each dr As DataRow In strDataDetail.Tables(0).Rows
+            For Each dr As DataRow In dsDataDetail.Tables(0).Rows
                 If IsSalesOrderTransactionDetailExisted(CStr(dr.Item("SalesOrderNo")), CStr(dr.Item("ItemBarcode"))) Then
                     ' The first failed update or insert stops the loop, and the rows after it are
                     ' not processed. Because result is then False, the device tables are kept, so
@@ -311,7 +311,7 @@ Public Class clsDatabaseFunctions
             WriteToLogFile("SynchFROMMobileSalesOrderDetail", ex.Message)
             SynchFROMMobileSalesOrderDetail = False
         Finally
-            strDataDetail = Nothing
+            dsDataDetail = Nothing
             If Not cn Is Nothing Then cn.Dispose()
         End Try
     End Function
@@ -797,13 +797,13 @@ Public Class clsDatabaseFunctions
     ''' </summary>
     Public Shared Function GetSalesOrderDataset() As System.Data.DataSet
 
-        Dim sodsTest As New OrderPickingManagerDK.SalesOrderDataSet
+        Dim sodsSalesOrder As New OrderPickingManagerDK.SalesOrderDataSet
 
         Dim soDataAdapter As New OrderPickingManagerDK.SalesOrderDataAdapter
 
-        soDataAdapter.Fill(sodsTest)
+        soDataAdapter.Fill(sodsSalesOrder)
 
-        GetSalesOrderDataset = sodsTest
+        GetSalesOrderDataset = sodsSalesOrder
     End Function
 
 

@@ -220,18 +220,14 @@ Public Class clsQuicken
         End Try
     End Sub
 
-    ''' <summary>
-    ''' Values are stored by position: the second argument goes to Rate and the third to Amount,
-    ''' whatever the parameter names say.
-    ''' </summary>
-    Private Function AddPurchaseOrderLineItem(ByVal strItemName As String, decCost As Decimal, _
-                                       decRate As Decimal, ByVal intQuantity As Integer, ByVal strDescription As String) As Boolean
+    Private Function AddPurchaseOrderLineItem(ByVal strItemName As String, decRate As Decimal, _
+                                       decAmount As Decimal, ByVal intQuantity As Integer, ByVal strDescription As String) As Boolean
         AddPurchaseOrderLineItem = False
         Try
             Dim dr As DataRow = dtPurchaseOrderLineItems.NewRow
             dr.Item("FullName") = strItemName
-            dr.Item("Rate") = decCost
-            dr.Item("Amount") = decRate
+            dr.Item("Rate") = decRate
+            dr.Item("Amount") = decAmount
             dr.Item("Quantity") = intQuantity
             dr.Item("Description") = strDescription
             ''Add to collection:
@@ -261,13 +257,13 @@ Public Class clsQuicken
             ''Make the qbxml Root Node <QBXML></QBXML>
             ''Root Nodes:
             Dim objQBXMLNode, objQBXMLMsgsRq, objPurchaseOrderAddRq, objPurchaseOrderAdd, objTxnDate, objAddress, _
-                objCustomerRef, objCustomerRefFullName, objShipTo1ShipAddress, objClassName, _
+                objVendorRef, objVendorRefFullName, objShipToEntityRef, objShipToEntityRefFullName, _
                 objAddress1, objAddress2, objAddressCity, objAddressState, objAddressPostalCode, objAddressCountry, _
                 objShipAddress, objShipAddress1, objShipAddress2, objShipAddressCity, objShipAddressState, _
-                objShipAddressPostalCode, objShipAddressCountry, objTerms, obTermsFullName, _
+                objShipAddressPostalCode, objShipAddressCountry, objTerms, objTermsFullName, _
                 objAddressNote, objShipAddressNote, objShipMethod, objShipMethodFullName, _
                 objPurchaseOrderLineAdd, objItemRef, objItemRefFullName, objDesc, objQuantity, objRate, objAmount As XmlNode
-            Dim objQBTxnDate As XmlAttribute
+            Dim objQBDefMacro As XmlAttribute
 
             objQBXMLNode = xmlDoc.CreateElement("QBXML")
             xmlDoc.AppendChild(objQBXMLNode)
@@ -285,25 +281,25 @@ Public Class clsQuicken
 
             objPurchaseOrderAdd = xmlDoc.CreateElement("PurchaseOrderAdd")
             objPurchaseOrderAddRq.AppendChild(objPurchaseOrderAdd)
-            objQBTxnDate = xmlDoc.CreateAttribute("defMacro")
-            objQBTxnDate.InnerText = "POrderSend"
-            objPurchaseOrderAdd.Attributes.SetNamedItem(objQBTxnDate)
+            objQBDefMacro = xmlDoc.CreateAttribute("defMacro")
+            objQBDefMacro.InnerText = "POrderSend"
+            objPurchaseOrderAdd.Attributes.SetNamedItem(objQBDefMacro)
 
 
             ' qbXML checks child order against its schema. VendorRef, ShipToEntityRef, TxnDate,
             ' VendorAddress, ShipAddress, TermsRef, ShipMethodRef and then the lines must stay in this
             ' sequence.
-            objCustomerRef = xmlDoc.CreateElement("VendorRef")
-            objPurchaseOrderAdd.AppendChild(objCustomerRef)
-            objCustomerRefFullName = xmlDoc.CreateElement("FullName")
-            objCustomerRefFullName.InnerText = strPOFullName
-            objCustomerRef.AppendChild(objCustomerRefFullName)
+            objVendorRef = xmlDoc.CreateElement("VendorRef")
+            objPurchaseOrderAdd.AppendChild(objVendorRef)
+            objVendorRefFullName = xmlDoc.CreateElement("FullName")
+            objVendorRefFullName.InnerText = strPOFullName
+            objVendorRef.AppendChild(objVendorRefFullName)
 
-            objShipTo1ShipAddress = xmlDoc.CreateElement("ShipToEntityRef")
-            objPurchaseOrderAdd.AppendChild(objShipTo1ShipAddress)
-            objClassName = xmlDoc.CreateElement("FullName")
-            objClassName.InnerText = strShipToFullName
-            objShipTo1ShipAddress.AppendChild(objClassName)
+            objShipToEntityRef = xmlDoc.CreateElement("ShipToEntityRef")
+            objPurchaseOrderAdd.AppendChild(objShipToEntityRef)
+            objShipToEntityRefFullName = xmlDoc.CreateElement("FullName")
+            objShipToEntityRefFullName.InnerText = strShipToFullName
+            objShipToEntityRef.AppendChild(objShipToEntityRefFullName)
 
             objTxnDate = xmlDoc.CreateElement("TxnDate")
             ' Format with an empty style returns the pattern text unchanged, so this is
@@ -363,9 +359,9 @@ Public Class clsQuicken
 
             objTerms = xmlDoc.CreateElement("TermsRef")
             objPurchaseOrderAdd.AppendChild(objTerms)
-            obTermsFullName = xmlDoc.CreateElement("FullName")
-            obTermsFullName.InnerText = strTermsRefFullName
-            objTerms.AppendChild(obTermsFullName)
+            objTermsFullName = xmlDoc.CreateElement("FullName")
+            objTermsFullName.InnerText = strTermsRefFullName
+            objTerms.AppendChild(objTermsFullName)
 
             objShipMethod = xmlDoc.CreateElement("ShipMethodRef")
             objPurchaseOrderAdd.AppendChild(objShipMethod)
@@ -1058,33 +1054,33 @@ Public Class clsQuicken
             xmlDoc.LoadXml(strXML)
             xmlSONodes = xmlDoc.SelectNodes("/QBXML/QBXMLMsgsRs/SalesOrderQueryRs/SalesOrderRet")
 
-            Dim strSOLineNumber As String
+            Dim strSalesOrderNo As String
             Dim intQty As Integer
-            Dim intActualQty As Integer
+            Dim intInvoicedQty As Integer
 
             For Each xmlSONode As XmlNode In xmlSONodes
                 ' Only orders whose IsFullyInvoiced text is exactly "false" contribute lines.
                 If xmlSONode.SelectSingleNode("IsFullyInvoiced").InnerText.Equals("false") Then
                     ''Get details for each sales order line:
-                    strSOLineNumber = xmlSONode.SelectSingleNode("RefNumber").InnerText
+                    strSalesOrderNo = xmlSONode.SelectSingleNode("RefNumber").InnerText
                     xmlSONodes = xmlSONode.SelectNodes("SalesOrderLineRet")
                     For Each xmlSalesOrderNode As XmlNode In xmlSONodes
                         intQty = 0
-                        intActualQty = 0
+                        intInvoicedQty = 0
                         ' CInt rounds fractional quantities to the nearest even number on ties, so
                         ' "2.5" becomes 2 and "3.5" becomes 4. A missing Quantity or Invoiced node
                         ' throws and ends the whole parse, returning only the rows read so far.
                         intQty = CInt(xmlSalesOrderNode.SelectSingleNode("Quantity").InnerText)
                         ' Lines are kept when Invoiced is below Quantity or is zero: Quantity 5
                         ' with Invoiced 2 is kept, 5 with 5 is dropped, and 0 with 0 is kept.
-                        intActualQty = CInt(xmlSalesOrderNode.SelectSingleNode("Invoiced").InnerText)
+                        intInvoicedQty = CInt(xmlSalesOrderNode.SelectSingleNode("Invoiced").InnerText)
                         'Only one selected for Picking: If not invoiced = Quantity
                         ''If invoiced = Quantity, so therefore should not be added, as it probably has already been invoiced
-                        If intActualQty < intQty Or (intActualQty = 0) Then
+                        If intInvoicedQty < intQty Or (intInvoicedQty = 0) Then
                             ''Add to datatable
                             drReturnDataRow = dtDataTable.NewRow
                             drReturnDataRow.Item("TxnLineID") = xmlSalesOrderNode.SelectSingleNode("TxnLineID").InnerText
-                            drReturnDataRow.Item("SalesOrderNo") = strSOLineNumber
+                            drReturnDataRow.Item("SalesOrderNo") = strSalesOrderNo
 
                             Dim dsItemDataSet As New DataSet
                             ''Lookup listID to obtain Item Bar code:
@@ -1174,14 +1170,14 @@ Public Class clsQuicken
             objQBInvoiceAdd = xmlDoc.CreateElement("InvoiceAdd")
             objQBInvoiceAddRq.AppendChild(objQBInvoiceAdd)
 
-            Dim objQBFullName As XmlNode
-            objQBFullName = xmlDoc.CreateElement("CustomerRef")
-            objQBInvoiceAdd.AppendChild(objQBFullName)
+            Dim objQBCustomerRef As XmlNode
+            objQBCustomerRef = xmlDoc.CreateElement("CustomerRef")
+            objQBInvoiceAdd.AppendChild(objQBCustomerRef)
 
-            Dim objQBFullNameAttribute As XmlNode
-            objQBFullNameAttribute = xmlDoc.CreateElement("FullName")
-            objQBFullNameAttribute.InnerText = strCustomerName
-            objQBFullName.AppendChild(objQBFullNameAttribute)
+            Dim objQBCustomerRefFullName As XmlNode
+            objQBCustomerRefFullName = xmlDoc.CreateElement("FullName")
+            objQBCustomerRefFullName.InnerText = strCustomerName
+            objQBCustomerRef.AppendChild(objQBCustomerRefFullName)
 
             Dim objIsToBePrinted As XmlNode
             objIsToBePrinted = xmlDoc.CreateElement("IsToBePrinted")
@@ -1262,15 +1258,15 @@ Public Class clsQuicken
     End Sub
 
     ''' <summary>
-    ''' The quantity is stored as text despite the parameter name, and nothing here checks it.
+    ''' The quantity is stored as text, and nothing here checks it.
     ''' </summary>
-    Private Function AddItem(ByVal strItemTxnLineID As String, ByVal intQuantity As String) As Boolean
+    Private Function AddItem(ByVal strItemTxnLineID As String, ByVal strQuantity As String) As Boolean
         AddItem = False
         Try
             ''Add to collection:
             Dim dr As DataRow = dtItems.NewRow
             dr.Item("ItemTxnLineID") = strItemTxnLineID
-            dr.Item("ItemQuantity") = intQuantity
+            dr.Item("ItemQuantity") = strQuantity
             dtItems.Rows.Add(dr)
             AddItem = True
         Catch ex As System.Exception

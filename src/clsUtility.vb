@@ -261,14 +261,14 @@ Public Class clsUtility
 
         While NodeList.MoveNext
             With NodeList.Current
-                Dim intC As XPathNodeIterator = .SelectDescendants(XPathNodeType.Element, False)
-                While intC.MoveNext
+                Dim NodeChildren As XPathNodeIterator = .SelectDescendants(XPathNodeType.Element, False)
+                While NodeChildren.MoveNext
                     ' Takes the value attribute of the first element whose key is
                     ' ConnectionString. Exit While leaves only this inner loop, so a match under a
                     ' later selected node overwrites it. Returns an empty string when nothing
                     ' matches.
-                    If intC.Current.GetAttribute("key", "").Equals("ConnectionString") Then
-                        str = intC.Current.GetAttribute("value", "")
+                    If NodeChildren.Current.GetAttribute("key", "").Equals("ConnectionString") Then
+                        str = NodeChildren.Current.GetAttribute("value", "")
                         Exit While
                     End If
 

@@ -29,7 +29,7 @@ Public Class frmDatabaseConnection
         Dim sConfigString As String = ""
         Dim strDbase As String = ""
         Dim sUserConfig As String = ""
-        Dim strPasword As String = ""
+        Dim strPassword As String = ""
 
         Try
 
@@ -37,7 +37,7 @@ Public Class frmDatabaseConnection
             ' saved values. The keys must match the ones built in btnSave_Click.
             If gConnectionString IsNot Nothing Then
                 Dim arrConfig As String()
-                Dim ServerVal As String()
+                Dim UserVal As String()
                 Dim PasswordVal As String()
 
                 strValue1 = gConnectionString
@@ -53,7 +53,7 @@ Public Class frmDatabaseConnection
                     ElseIf InStr(pconfig(i), "User ID") > 0 Then
                         sUserConfig = pconfig(i)
                     ElseIf InStr(pconfig(i), "Password") > 0 Then
-                        strPasword = pconfig(i)
+                        strPassword = pconfig(i)
                     End If
                 Next
 
@@ -61,11 +61,11 @@ Public Class frmDatabaseConnection
                 ' single empty element, so its field stays empty.
                 arrConfig = Split(sConfigString, "=", 2)
                 dbaseConfig = Split(strDbase, "=", 2)
-                ServerVal = Split(sUserConfig, "=", 2)
-                PasswordVal = Split(strPasword, "=", 2)
+                UserVal = Split(sUserConfig, "=", 2)
+                PasswordVal = Split(strPassword, "=", 2)
                 cmbServerNames.Text = arrConfig(UBound(arrConfig))
                 cmbDatabaseNames.Text = dbaseConfig(UBound(dbaseConfig))
-                txtLogin.Text = ServerVal(UBound(ServerVal))
+                txtLogin.Text = UserVal(UBound(UserVal))
                 txtPassword.Text = PasswordVal(UBound(PasswordVal))
             End If
 

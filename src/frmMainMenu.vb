@@ -230,9 +230,9 @@ Public Class frmMainMenu
                 End If
             End If
             checkSyncTimer.Enabled = True
-        Catch x_exception As Exception
-            If x_exception.Message.Trim.Length > 0 Then
-                MsgBox(x_exception.ToString)
+        Catch ex As Exception
+            If ex.Message.Trim.Length > 0 Then
+                MsgBox(ex.ToString)
             End If
             checkSyncTimer.Enabled = True
         End Try

@@ -206,7 +206,6 @@ Public Class clsDatabaseFunctions
     ''' </summary>
     Public Shared Function GenerateTestDataForGalvavel() As Boolean
         Dim blnValue As Boolean = False
-        Dim cn As SqlCeConnection = Nothing
         Dim strQuery As String = "Select SalesOrderID, DateStamp as TransactionDate, ItemNo as ItemBarcode, ItemQty as OrderedQty, ItemActualQty as ShipQty, SalesOrderNo, ItemDescription as ItemDesc, ItemInvoicedQty FROM SalesOrderDetail"
         Dim dsDataDetail As DataSet = Nothing
 
@@ -241,7 +240,6 @@ Public Class clsDatabaseFunctions
             blnValue = False
         Finally
             dsDataDetail = Nothing
-            If Not cn Is Nothing Then cn.Dispose()
         End Try
 
         Return blnValue
@@ -414,10 +412,8 @@ Public Class clsDatabaseFunctions
                                 ByVal blnIsOpen As Boolean _
                                 ) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strInsertQuery As String = ""
 
-        dsData = New System.Data.DataSet
         InsertSalesOrder = True
         Try
             strInsertQuery = "INSERT INTO SalesOrder(" & _
@@ -459,12 +455,10 @@ Public Class clsDatabaseFunctions
     ''' Returns all server detail lines for one order. A failure is logged and rethrown.
     ''' </summary>
     Public Shared Function GetSalesOrderDetailDataset(ByVal strSalesOrderNo As String) As System.Data.DataSet
-        Dim blnResult As Boolean
         Dim dsData As System.Data.DataSet
         Dim strSelectQuery As String = ""
 
         dsData = New System.Data.DataSet
-        blnResult = False
         Try
             strSelectQuery = "SELECT SalesOrderDetailID, ItemCode, ItemNo, ItemDescription, ItemQty, ItemActualQty, SalesOrderID, DateStamp, SalesOrderNo, ItemTxnID, ItemInvoicedQty FROM SalesOrderDetail " & _
             "WHERE SalesOrderNo = '" & Replace(strSalesOrderNo, "'", "''") & "'"
@@ -531,10 +525,8 @@ Public Class clsDatabaseFunctions
                                     ByVal strDateStamp As String, _
                                     ByVal strTxnID As String, ByVal strInvoicedQty As String, ByVal strItemCode As String) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strInsertQuery As String = ""
 
-        dsData = New System.Data.DataSet
         InsertSalesOrderItem = True
         Try
             strInsertQuery = "INSERT INTO SalesOrderDetail(" & _
@@ -582,10 +574,8 @@ Public Class clsDatabaseFunctions
                                    ByVal strSalesOrderNo As String, _
                                    ByVal strDateStamp As String, ByVal strInvoicedQty As String, ByVal strItemCode As String) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strQuery As String = ""
 
-        dsData = New System.Data.DataSet
         UpdateSalesOrderItem = True
         Try
             strQuery = "UPDATE SalesOrderDetail SET " & _
@@ -646,10 +636,8 @@ Public Class clsDatabaseFunctions
                 ByVal strItemActualQty As String, _
                 ByVal strSalesOrderNo As String, ByVal strItemDesc As String, ByVal strInvoicedQty As String) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strInsertQuery As String = ""
 
-        dsData = New System.Data.DataSet
         InsertSalesOrderTransactionDetail = True
         Try
             ' An empty shipped quantity is stored as "0". Nothing here raises
@@ -693,10 +681,8 @@ Public Class clsDatabaseFunctions
                     ByVal strItemActualQty As String, _
                     ByVal strSalesOrderNo As String, ByVal strDesc As String, ByVal strInvoicedQty As String) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strQuery As String = ""
 
-        dsData = New System.Data.DataSet
         UpdatedSalesOrderTransactionDetail = True
         Try
             If strItemActualQty.Length = 0 Then strItemActualQty = "0"
@@ -728,10 +714,8 @@ Public Class clsDatabaseFunctions
                 ByVal strItemNo As String, _
                 ByVal strItemActualQty As String) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strQuery As String = ""
 
-        dsData = New System.Data.DataSet
         UpdatedSalesOrderDetail = True
         Try
             If strItemActualQty.Length = 0 Then strItemActualQty = "0"
@@ -764,10 +748,8 @@ Public Class clsDatabaseFunctions
                           ByVal strSalesOrderSubTotal As String, _
                           ByVal strSalesOrderTotalAmount As String) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strQuery As String = ""
 
-        dsData = New System.Data.DataSet
         UpdateSalesOrder = True
         Try
 
@@ -863,10 +845,8 @@ Public Class clsDatabaseFunctions
 
     Public Shared Function UpdateSalesOrderStatus(ByVal blnIsOpen As Boolean) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strUpdateQuery As String = ""
 
-        dsData = New System.Data.DataSet
         UpdateSalesOrderStatus = True
         Try
             ' There is no WHERE clause, so every row in SalesOrderStatus gets the flag. The
@@ -889,10 +869,8 @@ Public Class clsDatabaseFunctions
     ''' </summary>
     Public Shared Function InsertSalesOrderStatus(ByVal blnIsOpen As Boolean) As Boolean
 
-        Dim dsData As System.Data.DataSet
         Dim strInsertQuery As String = ""
 
-        dsData = New System.Data.DataSet
         InsertSalesOrderStatus = True
         Try
             strInsertQuery = "INSERT INTO SalesOrderStatus(" & _

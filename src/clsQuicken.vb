@@ -250,7 +250,6 @@ Public Class clsQuicken
         Dim strXMLToSend As String = ""
         Dim strResponse As String = ""
         Dim xmlDoc As New XmlDocument
-        Dim xmlResponseDoc As New XmlDocument
 
         Try
             ''Create datarequest qbxml
@@ -302,10 +301,8 @@ Public Class clsQuicken
             objShipToEntityRef.AppendChild(objShipToEntityRefFullName)
 
             objTxnDate = xmlDoc.CreateElement("TxnDate")
-            ' Format with an empty style returns the pattern text unchanged, so this is
-            ' ToString("yyyy-MM-dd"). Today's local date is always used, never a date from the
-            ' data set.
-            objTxnDate.InnerText = Date.Now.ToString(Format("yyyy-MM-dd", ""))
+            ' Today's local date is always used, never a date from the data set.
+            objTxnDate.InnerText = Date.Now.ToString("yyyy-MM-dd")
             objPurchaseOrderAdd.AppendChild(objTxnDate)
 
 
@@ -395,13 +392,13 @@ Public Class clsQuicken
                 objPurchaseOrderLineAdd.AppendChild(objQuantity)
 
                 objRate = xmlDoc.CreateElement("Rate")
-                ' The same pattern gives two decimals, so 33 becomes "33.00" and 12.5 becomes
-                ' "12.50". The decimal separator comes from the current culture.
-                objRate.InnerText = decRate.ToString(Format("0.00", ""))
+                ' Two decimals, so 33 becomes "33.00" and 12.5 becomes "12.50". The decimal
+                ' separator comes from the current culture.
+                objRate.InnerText = decRate.ToString("0.00")
                 objPurchaseOrderLineAdd.AppendChild(objRate)
 
                 objAmount = xmlDoc.CreateElement("Amount")
-                objAmount.InnerText = decAmount.ToString(Format("0.00", ""))
+                objAmount.InnerText = decAmount.ToString("0.00")
                 objPurchaseOrderLineAdd.AppendChild(objAmount)
             Next
 
@@ -662,7 +659,6 @@ Public Class clsQuicken
         Dim strXMLToSend As String = ""
         Dim strResponse As String = ""
         Dim xmlDoc As New XmlDocument
-        Dim xmlResponseDoc As New XmlDocument
         QBGetSpecificItemDataset = Nothing
         Try
             ''Create datarequest qbxml
@@ -741,7 +737,6 @@ Public Class clsQuicken
         Dim strXMLToSend As String = ""
         Dim strResponse As String = ""
         Dim xmlDoc As New XmlDocument
-        Dim xmlResponseDoc As New XmlDocument
         QBGetSalesOrderDataset = Nothing
         Try
             ''Create datarequest qbxml
@@ -821,7 +816,6 @@ Public Class clsQuicken
         Dim strXMLToSend As String = ""
         Dim strResponse As String = ""
         Dim xmlDoc As New XmlDocument
-        Dim xmlResponseDoc As New XmlDocument
         QBGetSalesOrderDetailDataset = Nothing
         Try
             ''Create datarequest qbxml
@@ -1063,8 +1057,7 @@ Public Class clsQuicken
                 If xmlSONode.SelectSingleNode("IsFullyInvoiced").InnerText.Equals("false") Then
                     ''Get details for each sales order line:
                     strSalesOrderNo = xmlSONode.SelectSingleNode("RefNumber").InnerText
-                    xmlSONodes = xmlSONode.SelectNodes("SalesOrderLineRet")
-                    For Each xmlSalesOrderNode As XmlNode In xmlSONodes
+                    For Each xmlSalesOrderNode As XmlNode In xmlSONode.SelectNodes("SalesOrderLineRet")
                         intQty = 0
                         intInvoicedQty = 0
                         ' CInt rounds fractional quantities to the nearest even number on ties, so
@@ -1099,7 +1092,6 @@ Public Class clsQuicken
                                 Next
                             Catch ex As Exception
                                 drReturnDataRow.Item("Barcode") = ""
-                                drReturnDataRow.Item("ItemCode") = drReturnDataRow.Item("ItemCode")
                             End Try
 
                             Try
@@ -1139,7 +1131,6 @@ Public Class clsQuicken
         Dim strXMLToSend As String = ""
         Dim strResponse As String = ""
         Dim xmlDoc As New XmlDocument
-        Dim xmlResponseDoc As New XmlDocument
         QBCreateInvoice = True
         Try
             ''Make the qbxml Root Node <QBXML></QBXML>

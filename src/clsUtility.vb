@@ -168,7 +168,7 @@ Public Class clsUtility
     ''' Today's log file, the one WriteToLogFile appends to and frmLog shows.
     ''' </summary>
     Public Shared Function GetLogFileName() As String
-        Return Application.StartupPath & "\Log_" & Format(Today, "dd-MM-yy").ToString & ".txt"
+        Return Application.StartupPath & "\Log_" & Format(Today, "dd-MM-yy") & ".txt"
     End Function
 
     Public Shared Sub WriteToLogFile(ByVal location As String, Optional ByVal err As String = "")

@@ -139,8 +139,7 @@ Module mdlEncryption
             Dim inBuff() As Byte = myASCIIEncoder.GetBytes(strData)
             Dim enBuff() As Byte
 
-            Dim cspProvider As RSACryptoServiceProvider = mRSACSP
-            enBuff = cspProvider.Encrypt(inBuff, False)
+            enBuff = mRSACSP.Encrypt(inBuff, False)
 
             RSAEncrypt = Convert.ToBase64String(enBuff)
         Catch ex As Exception
@@ -157,8 +156,7 @@ Module mdlEncryption
             Dim inBuff() As Byte = Convert.FromBase64String(strData)
             Dim enBuff() As Byte
 
-            Dim cspProvider As RSACryptoServiceProvider = mRSACSP
-            enBuff = cspProvider.Decrypt(inBuff, False)
+            enBuff = mRSACSP.Decrypt(inBuff, False)
 
             RSADecrypt = myASCIIEncoder.GetString(enBuff)
         Catch ex As Exception

@@ -69,7 +69,7 @@ Module mdlStartUp
 
             fs = New FileStream(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments) & "\Order Picking Manager.txt", FileMode.Create)
             sw = New StreamWriter(fs)
-            sw.WriteLine(Path.GetDirectoryName((Assembly.GetExecutingAssembly()).Location())) 'execuatble path
+            sw.WriteLine(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)) 'execuatble path
             sw.Close()
             fs.Close()
 
